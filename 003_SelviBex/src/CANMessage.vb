@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports FenteTia.PRIRIMEXDisplay
+Imports MelroRia.PRIRIMEXDisplay
 
 Public Class CANMessage
     Public X2Master As FenteTia.X2Connection

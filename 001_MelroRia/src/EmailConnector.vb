@@ -41,10 +41,9 @@ Public Class EmailConnector
             decryptedPass = _Password
         End Try
         Dim msg As New MailMessage
-        ' The initializer assigns in the order written, so the explicit Credentials replace the
-        ' defaults set by UseDefaultCredentials.
+        ' The explicit Credentials are used; Mono refuses UseDefaultCredentials = True.
         Dim SmtpClient1 As New SmtpClient With {
-            .UseDefaultCredentials = True,
+            .UseDefaultCredentials = False,
             .Credentials = New Net.NetworkCredential(_Username, decryptedPass),
             .Port = _Port,
             .EnableSsl = _EnableSsl,

@@ -102,7 +102,7 @@ Public Module PRIRIMEXFileSystem
     Public Function FileSystem_RenameFilesInFolder(FolderPath As String, Prefix As String, Optional Postfix As String = "", Optional Extention As Boolean = True) As Boolean
         Try
             For Each File In Directory.GetFiles(FolderPath)
-                Dim FName As String = Path.GetFileName(File)
+                Dim FName As String = Path.GetFileNameWithoutExtension(File)
                 Dim ext As String = Path.GetExtension(File)
                 Dim NewFileName As String = Prefix & FName & Postfix & IIf(Extention, ext, "")
 

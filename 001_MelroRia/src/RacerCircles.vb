@@ -61,6 +61,7 @@ Public Module RacerCircles
         Dim bmp As New Bitmap(100, 100)
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.FillEllipse(RandBrush(), 25, 25, 50, 50)
+        g.FillEllipse(FlagBrush, 35, 35, 30, 30)
 
         Dim SpecNumFont As Font = New Font("Arial", 20, FontStyle.Bold)
         Dim format = New StringFormat()
@@ -81,6 +82,7 @@ Public Module RacerCircles
         format.Alignment = StringAlignment.Center
         format.LineAlignment = StringAlignment.Center
         Dim mynum As String = ReturnDigits(Number.ToString)
+        g.DrawString(mynum, SpecNumFont, NumberBrush, New Point(40, 40), format)
 
         Return bmp
     End Function

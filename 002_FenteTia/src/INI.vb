@@ -29,9 +29,6 @@ Public Class INI
             If i < Lines.Count AndAlso Not Lines(i).TrimStart.StartsWith("[") Then
                 Lines(i) = Key & "=" & Value
             Else
-                Do While i - 1 > At AndAlso Lines(i - 1).Trim = ""
-                    i -= 1
-                Loop
                 Lines.Insert(i, Key & "=" & Value)
             End If
         End If

@@ -6,28 +6,30 @@ Imports MylapsSDK.Objects
 
 Namespace MylapsSDK.OnboardFeed
     ''' <summary>
-    ''' Some flags have two or three names. The first name of each value is the one it prints as.
+    ''' Some flags have two or three names. Enum.ToString picks among them by a binary search over
+    ''' the declaration order, so each value's names are ordered to make it print as the name Form1
+    ''' expects: WarmUpLap, ChequeredFlag, and the plain colour for the others.
     ''' </summary>
     Public Enum Flag As Byte
         Unknown = 0
         Green = 1
         GreenFlag = 1
-        Yellow = 2
         YellowSector1 = 2
+        Yellow = 2
         DoubleYellow = 3
         YellowCrossed = 3
         Red = 4
         RedFlag = 4
-        White = 5
         WhiteSlower = 5
-        ChequeredFlag = 6
+        White = 5
         Finish = 6
+        ChequeredFlag = 6
         Checkered = 6
-        Blue = 7
         BlueFlag = 7
-        WarmUpLap = 8
+        Blue = 7
         Purple = 8
         EndOfSession = 8
+        WarmUpLap = 8
         Check = 9
         Black = 10
     End Enum

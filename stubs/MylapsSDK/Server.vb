@@ -110,6 +110,7 @@ Namespace MylapsSDK.Objects
 
     Public Class MTA
         Friend Const ScenarioVariable As String = "X2_SCENARIO"
+        Private Const ReplyTime As Integer = 100
         Friend ReadOnly Subs As New HashSet(Of String)
         Friend Streaming As Boolean
         Private ReadOnly _sdk As SDK
@@ -249,8 +250,8 @@ Namespace MylapsSDK.Objects
             _sdk.Post(Date.UtcNow, Me, Sub() Deliver(kind, nType, payload))
         End Sub
 
-        Private Sub PostState(ByVal state As CONNECTIONSTATE)
-            _sdk.Post(Date.UtcNow, Me, Sub() RaiseState(state))
+        Private Sub PostState(ByVal state As CONNECTIONSTATE, Optional ByVal delay As Integer = 0)
+            _sdk.Post(Date.UtcNow.AddMilliseconds(delay), Me, Sub() RaiseState(state))
         End Sub
 
         Private Sub RaiseState(ByVal state As CONNECTIONSTATE)
@@ -281,7 +282,7 @@ Namespace MylapsSDK.Objects
         ''' <summary>
         ''' A loopback address reaches the scenario's server: authenticating, then streaming when user
         ''' and password are the scenario's, else authentication failed. Any other address, or no
-        ''' readable scenario, reports that connecting failed.
+        ''' readable scenario, reports that connecting failed. The answers take ReplyTime ms.
         ''' </summary>
         Public Sub Connect(ByVal ip As String, ByVal user As String, ByVal password As String)
             Dim address As IPAddress = Nothing
@@ -290,14 +291,14 @@ Namespace MylapsSDK.Objects
                 scenario = Scenario.Read(Environment.GetEnvironmentVariable(ScenarioVariable))
             End If
             If scenario Is Nothing Then
-                PostState(CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING)
+                PostState(CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING, ReplyTime)
                 Return
             End If
             PostState(CONNECTIONSTATE.CS_ESTABLISHED_AUTHENTICATING)
             If user = scenario.User AndAlso password = scenario.Password Then
-                _sdk.Post(Date.UtcNow, Me, Sub() StartStreaming(scenario))
+                _sdk.Post(Date.UtcNow.AddMilliseconds(ReplyTime), Me, Sub() StartStreaming(scenario))
             Else
-                PostState(CONNECTIONSTATE.CS_DISCONNECTED_AUTHENTICATION_FAILED)
+                PostState(CONNECTIONSTATE.CS_DISCONNECTED_AUTHENTICATION_FAILED, ReplyTime)
             End If
         End Sub
 

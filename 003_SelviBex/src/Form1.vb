@@ -1528,7 +1528,7 @@ Public Class Form1
     End Sub
 
     Private Sub OpenClassImagesFolderToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenClassImagesFolderToolStripMenuItem.Click
-        System.Diagnostics.Process.Start("explorer.exe", Registration._FileLocation + "\CarIcons")
+        System.Diagnostics.Process.Start("explorer.exe", """" + Registration._FileLocation + "\CarIcons""")
 
     End Sub
 

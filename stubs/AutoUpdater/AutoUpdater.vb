@@ -1,17 +1,21 @@
 ' Stand-in for AutoUpdater.exe, the separate updater program that SplashScreen copies into the
 ' program's data folder and that Check for Updates starts. It fetches no update: it reads the
-' update.ini that SplashScreen writes beside it and reports what it read.
+' update.ini that SplashScreen writes beside it and reports what it read, on the console and in
+' AutoUpdater.log beside it.
 Module AutoUpdater
     Function Main() As Integer
         Dim IniFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "update.ini")
-        If Not File.Exists(IniFile) Then
-            Console.WriteLine("AutoUpdater: no update.ini at " & IniFile)
-            Return 1
+        Dim Report As New List(Of String)
+        If File.Exists(IniFile) Then
+            Report.AddRange(File.ReadAllLines(IniFile).Where(Function(Line) Line.Contains("=")))
+            Report.Add("no update server here; nothing to update")
+        Else
+            Report.Add("no update.ini at " & IniFile)
         End If
-        For Each Line As String In File.ReadAllLines(IniFile)
-            If Line.Contains("=") Then Console.WriteLine("AutoUpdater: " & Line)
+        For Each Line As String In Report
+            Console.WriteLine("AutoUpdater: " & Line)
         Next
-        Console.WriteLine("AutoUpdater: no update server here; nothing to update")
-        Return 0
+        File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AutoUpdater.log"), Report)
+        Return If(File.Exists(IniFile), 0, 1)
     End Function
 End Module

@@ -49,8 +49,8 @@ Public Class CANMessage
 
         Dim HexID As UInt16 = 0
 
-        ' The ID must be decimal digits from 0 to 65535; a string such as "FF" is rejected.
-        If Not UInt16.TryParse(HexIDTB.Text, HexID) Then
+        ' The ID is read as base-16, like the data boxes: "1F0" is 496; above FFFF is rejected.
+        If Not UInt16.TryParse(HexIDTB.Text, Globalization.NumberStyles.HexNumber, Nothing, HexID) Then
             MsgBox("Hex ID is Invalid")
             Exit Sub
         End If

@@ -49,7 +49,7 @@ Public Class X2ConnectionTests
     Private Shared Function WatchFlags(X2 As X2Connection) As ConcurrentQueue(Of String)
         Dim Sent As New ConcurrentQueue(Of String)
         X2.X2NotifyCANMessage.Add(Sub(Messages)
-                                      For Each M As CANMessage In Messages
+                                      For Each M As MylapsSDK.Objects.CANMessage In Messages
                                           Dim R As New ReceivedOnboardFeedMessage(M)
                                           If M.IsOnboardFeedMessage AndAlso R.Type = 336 Then
                                               Dim F As New OnboardFeedFlag(R)
@@ -190,7 +190,7 @@ Public Class X2ConnectionTests
         Dim X2 As New X2Connection("Tests")
         Dim Seen As New ConcurrentQueue(Of String)
         X2.X2NotifyCANMessage.Add(Sub(Messages)
-                                      For Each M As CANMessage In Messages
+                                      For Each M As MylapsSDK.Objects.CANMessage In Messages
                                           Dim R As New ReceivedOnboardFeedMessage(M)
                                           Seen.Enqueue(R.TransponderId & ":" & R.Type & ":" & M.IsOnboardFeedMessage)
                                       Next

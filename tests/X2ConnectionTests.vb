@@ -87,10 +87,8 @@ Public Class X2ConnectionTests
         Assert.True(WaitFor(Function() States.Contains(2)))
         Assert.Equal({3, 2}, States.ToArray())
 
-        Dim Errors As New List(Of Exception)
-        Elsewhere.X2LogErrors.Add(Sub(Ex, Level) Errors.Add(Ex))
-        Assert.False(Elsewhere.Connect("not an address", "admin", "x2pass"))
-        Assert.IsType(Of ArgumentException)(Assert.Single(Errors))
+        ' A bad IP is thrown to the caller, which tells the user.
+        Assert.Equal("Server IP is Invalid", Assert.Throws(Of ArgumentException)(Function() Elsewhere.Connect("not an address", "admin", "x2pass")).Message)
     End Sub
 
     <Fact>

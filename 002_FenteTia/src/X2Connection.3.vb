@@ -21,9 +21,9 @@ Partial Public Class X2Connection
     End Function
 
     Public Function Connect(ByVal IP As String, ByVal User As String, ByVal Pass As String) As Boolean
+        Dim _IP As System.Net.IPAddress = Nothing
+        If Not System.Net.IPAddress.TryParse(IP, _IP) Then Throw New ArgumentException("Server IP is Invalid")
         Try
-            Dim _IP As System.Net.IPAddress = Nothing
-            If Not System.Net.IPAddress.TryParse(IP, _IP) Then Throw New ArgumentException("Server IP is Invalid")
 
             If IP = "0.0.0.0" Then
                 CloseX2()

@@ -911,7 +911,7 @@ Public Class Form1
             ' This depends on X2Connection throwing with exactly this message text.
             If ex.Message = "Server IP is Invalid" Then
                 MsgBox("Invalid IP Address!", MsgBoxStyle.Exclamation, "Error")
-                X2Info(0)
+                X2Info(3)
             Else
                 ErrorLog.WriteEx(ex)
             End If

@@ -4,7 +4,9 @@
 ' AutoUpdater.log beside it.
 Module AutoUpdater
     Function Main() As Integer
-        Dim IniFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "update.ini")
+        ' Started by a path with backslashes under Mono, its folder is read from its own location.
+        Dim Folder As String = Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location.Replace("\", Path.DirectorySeparatorChar))
+        Dim IniFile As String = Path.Combine(Folder, "update.ini")
         Dim Report As New List(Of String)
         If File.Exists(IniFile) Then
             Report.AddRange(File.ReadAllLines(IniFile).Where(Function(Line) Line.Contains("=")))
@@ -15,7 +17,7 @@ Module AutoUpdater
         For Each Line As String In Report
             Console.WriteLine("AutoUpdater: " & Line)
         Next
-        File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AutoUpdater.log"), Report)
+        File.WriteAllLines(Path.Combine(Folder, "AutoUpdater.log"), Report)
         Return If(File.Exists(IniFile), 0, 1)
     End Function
 End Module

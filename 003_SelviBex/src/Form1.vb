@@ -1405,9 +1405,9 @@ Public Class Form1
     ''' reloaded so tiles are fetched through it.
     ''' </summary>
     Private Sub UpdateProxy()
-        If AppSettings.ProxyEnable Then
-            Dim port As Integer = AppSettings.ProxyPort
-            GMapProvider.WebProxy = New System.Net.WebProxy(AppSettings.ProxyServer, port)
+        If My.Settings.ProxyEnabled Then
+            Dim port As Integer = My.Settings.ProxyPort
+            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, port)
             GMap1.ReloadMap()
         Else
             GMapProvider.WebProxy = Nothing

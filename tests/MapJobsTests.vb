@@ -52,6 +52,14 @@ Friend Module MapDriver
                End Sub
     End Function
 
+    ' Types a full path as the file name in Mono's file dialog and presses its Save or Open button.
+    Function Choosing(FileName As String) As Action(Of Form)
+        Return Sub(Dialog)
+                   All(Of ComboBox)(Dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+                   Dialog.AcceptButton.PerformClick()
+               End Sub
+    End Function
+
     Function Pressing(Caption As String) As Action(Of Form)
         Return Sub(Box) All(Of Button)(Box).First(Function(b) b.Text.Replace("&", "") = Caption).PerformClick()
     End Function

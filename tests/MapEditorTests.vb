@@ -35,8 +35,8 @@ Public Class MapEditorTests
         Assert.Empty(MapDriver.Failures)
     End Sub
 
-    ' Adds a map, drags the view from 0,0 at zoom 2 to near Calder Park (-37.86, 144.65), zooms in
-    ' to 16 and saves it to load on start.
+    ' Adds a map, drags the view with the right button from 0,0 at zoom 2 to about -37.7, 144.1,
+    ' zooms in to 16 and saves it to load on start.
     Private Sub AddTrack(Editor As Configure, Name As String)
         Answer("New Map Name", Typing(Name))
         Editor.AddNewMapBTN.PerformClick()

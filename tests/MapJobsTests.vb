@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading
 Imports FenteTia
 Imports GMap.NET
 Imports GMap.NET.MapProviders
@@ -40,10 +39,6 @@ Friend Module MapDriver
         Tick.Start()
     End Sub
 
-    Function All(Of T As Control)(Parent As Control) As IEnumerable(Of T)
-        Return Parent.Controls.Cast(Of Control).SelectMany(Function(c) If(TypeOf c Is T, {CType(c, T)}, {}).Concat(All(Of T)(c)))
-    End Function
-
     ' Types Text into an InputBox and presses OK.
     Function Typing(Text As String) As Action(Of Form)
         Return Sub(Box)
@@ -55,13 +50,13 @@ Friend Module MapDriver
     ' Types a full path as the file name in Mono's file dialog and presses its Save or Open button.
     Function Choosing(FileName As String) As Action(Of Form)
         Return Sub(Dialog)
-                   All(Of ComboBox)(Dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+                   Dialog.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
                    Dialog.AcceptButton.PerformClick()
                End Sub
     End Function
 
     Function Pressing(Caption As String) As Action(Of Form)
-        Return Sub(Box) All(Of Button)(Box).First(Function(b) b.Text.Replace("&", "") = Caption).PerformClick()
+        Return Sub(Box) Box.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = Caption).PerformClick()
     End Function
 End Module
 
@@ -233,6 +228,7 @@ Public Class MapJobsTests
         Assert.Equal({"Turn 1"}, Main.ZonelistCB.Items.Cast(Of String))
         Assert.Equal("Turn 1", Form1.ZonesOverlay.Polygons.Single().Name)
 
+        ' Save and Delete sit in the debug box, which starts hidden. With no cars Delete marks nothing.
         Main.DebugMenuGB.Visible = True
         Main.MapPresetSave.PerformClick()
         Main.MessageLogToolStripMenuItem.PerformClick()

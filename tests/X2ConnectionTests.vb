@@ -34,7 +34,7 @@ Public Class X2ConnectionTests
         X2.X2NotifyConnectionState.Add(Sub(s) States.Enqueue(s))
         X2.SetRefreshRate(100)
         Assert.True(X2.Connect(IP, User, Pass))
-        If User = "admin" And Pass = "x2pass" And IP = "127.0.0.1" Then Assert.True(WaitFor(Function() States.Contains(1)), "no streaming")
+        If User = "admin" And Pass = "x2pass" And IP = "127.0.0.1" Then Assert.True(WaitFor(Function() States.Contains(1), 15), "no streaming")
         Return States
     End Function
 

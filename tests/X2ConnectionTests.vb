@@ -349,4 +349,26 @@ Public Class X2ConnectionTests
             [Stop](X2, States)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TriggerDriverAndStatusNotificationsAreForwarded()
+        Dim Scenario As String = Path.GetTempFileName()
+        File.WriteAllLines(Scenario, {"login,admin,x2pass", "event,0.1,passingtrigger", "event,0.1,looptrigger", "event,0.1,driverinfo", "event,0.1,transponderstatus", "event,0.1,iostatus"})
+        Environment.SetEnvironmentVariable("X2_SCENARIO", Scenario)
+        Dim X2 As New X2Connection("Tests")
+        Dim Got As New ConcurrentQueue(Of String)
+        X2.X2NotifyPassingTrigger.Add(Sub(L) Got.Enqueue("passing trigger " & L.Count))
+        X2.X2NotifyLoopTrigger.Add(Sub(T) Got.Enqueue("loop trigger"))
+        X2.X2NotifyDriverInfo.Add(Sub(T, L) Got.Enqueue("driver info " & T.ToString))
+        X2.X2NotifyTransponderStatus.Add(Sub(S) Got.Enqueue("transponder status"))
+        X2.X2NotifyIOStatus.Add(Sub(S) Got.Enqueue("io status"))
+        Dim States = Start(X2)
+        Try
+            Assert.True(WaitFor(Function() Got.Contains("io status")))
+            Assert.Equal({"passing trigger 1", "loop trigger", "driver info MDP_NOTIFY_ADDITION", "transponder status", "io status"}, Got.ToArray())
+        Finally
+            [Stop](X2, States)
+            File.Delete(Scenario)
+        End Try
+    End Sub
 End Class

@@ -123,6 +123,8 @@ Partial Public Class X2Connection
                 'Passings
                 LocalEventData.SubscribeToEventData(MylapsSDKLibrary.MTAEVENTDATA.MED_PASSINGTRIGGER)
                 _mta.AddPassingTriggerContainer(LocalEventData, AddressOf NotifyPassingTrigger)
+                LocalEventData.SubscribeToEventData(MylapsSDKLibrary.MTAEVENTDATA.MED_LOOPTRIGGER)
+                _mta.AddLoopTriggerContainer(LocalEventData, AddressOf NotifyLoopTrigger)
 
                 'CanMessage
                 _mta.AddCanMessageContainer2(LocalEventData, AddressOf NotifyMessageReceived)

@@ -30,6 +30,7 @@ Namespace MylapsSDK
         Public Enum MTAEVENTDATA
             MED_PASSING
             MED_PASSINGTRIGGER
+            MED_LOOPTRIGGER
             MED_RFTRANSPONDER_GPSINFO
             MED_RFTRANSPONDER_SPEEDINFO
             MED_CANMESSAGE

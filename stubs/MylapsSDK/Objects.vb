@@ -144,7 +144,7 @@ Namespace MylapsSDK.Objects
         End Function
     End Class
 
-    ' Event types the handlers take but the stand-in's server never sends.
+    ' Event types whose members no caller reads; the scenario's server sends them empty.
     Public Class PassingTrigger
     End Class
 

@@ -205,6 +205,10 @@ Namespace MylapsSDK.Objects
             Register(MTAEVENTDATA.MED_PASSINGTRIGGER, subject.Subs, Sub(t, x) handler(t, x, subject))
         End Sub
 
+        Public Sub AddLoopTriggerContainer(ByVal subject As EventData, ByVal handler As Action(Of MDP_NOTIFY_TYPE, LoopTrigger, EventData))
+            Register(MTAEVENTDATA.MED_LOOPTRIGGER, subject.Subs, Sub(t, x) handler(t, x, subject))
+        End Sub
+
         Public Sub AddPassingContainer(ByVal subject As EventData, ByVal handler As Action(Of MDP_NOTIFY_TYPE, List(Of Passing), EventData))
             Register(MTAEVENTDATA.MED_PASSING, subject.Subs, Sub(t, x) handler(t, x, subject))
         End Sub
@@ -336,7 +340,8 @@ Namespace MylapsSDK.Objects
         End Sub
 
         ''' <summary>
-        ''' Delivers one scenario event: gps, speed, passing or io.
+        ''' Delivers one scenario event: gps, speed, passing or io, or one of the kinds whose fields
+        ''' no caller reads, sent empty: passingtrigger, looptrigger, driverinfo, transponderstatus, iostatus.
         ''' </summary>
         Private Sub Play(ByVal f As String())
             Dim added As MDP_NOTIFY_TYPE = MDP_NOTIFY_TYPE.MDP_NOTIFY_ADDITION
@@ -354,6 +359,16 @@ Namespace MylapsSDK.Objects
                 Case "io"
                     Deliver(MTAEVENTDATA.MED_IOEVENT, added, New List(Of IOEvent) From {
                         New IOEvent With {.IOTerminalID = CUInt(f(3)), .Channel = CByte(f(4)), .IsInputChange = True, .IsEdgeRising = f(5) = "rise"}})
+                Case "passingtrigger"
+                    Deliver(MTAEVENTDATA.MED_PASSINGTRIGGER, added, New List(Of PassingTrigger) From {New PassingTrigger})
+                Case "looptrigger"
+                    Deliver(MTAEVENTDATA.MED_LOOPTRIGGER, added, New LoopTrigger)
+                Case "driverinfo"
+                    Deliver(MTAEVENTDATA.MED_GENERIC, added, New List(Of DriverInfo) From {New DriverInfo})
+                Case "transponderstatus"
+                    Deliver(MTAEVENTDATA.MED_TRANSPONDERSTATUS, added, New TransponderStatus)
+                Case "iostatus"
+                    Deliver(MTAEVENTDATA.MED_IOSTATUS, added, New IOStatus)
             End Select
         End Sub
 

@@ -233,7 +233,7 @@ Public Class MapJobsTests
         Main.MapPresetSave.PerformClick()
         Main.MessageLogToolStripMenuItem.PerformClick()
         Assert.True(Main.LogWindow.Visible)
-        Assert.Equal("Test", Main.LogWindow.LogList.Items.Cast(Of ListViewItem).Single().Text)
+        Assert.Equal("Test", Main.LogWindow.ListView1.Items.Cast(Of ListViewItem).Single().Text)
         Main.MapPresetDelete.PerformClick()
     End Sub
 

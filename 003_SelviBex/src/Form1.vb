@@ -1026,7 +1026,7 @@ Public Class Form1
     Private Sub MapPresetSave_Click(sender As Object, e As EventArgs) Handles MapPresetSave.Click
 
         Dim Item1 As New ListViewItem("Test")
-        LogWindow.LogList.Items.Add(Item1)
+        LogWindow.ListView1.Items.Add(Item1)
 
     End Sub
 

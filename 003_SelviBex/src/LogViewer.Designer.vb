@@ -23,7 +23,6 @@ Partial Class LogViewer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.ListView1 = New System.Windows.Forms.ListView()
-        Me.LogList = Me.ListView1
         Me.SuspendLayout()
         '
         'ListView1

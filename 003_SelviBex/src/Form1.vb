@@ -1026,7 +1026,7 @@ Public Class Form1
     Private Sub MapPresetSave_Click(sender As Object, e As EventArgs) Handles MapPresetSave.Click
 
         Dim Item1 As New ListViewItem("Test")
-        LogWindow.LogList.Items.Add(Item1)
+        LogWindow.ListView1.Items.Add(Item1)
 
     End Sub
 
@@ -1405,9 +1405,9 @@ Public Class Form1
     ''' reloaded so tiles are fetched through it.
     ''' </summary>
     Private Sub UpdateProxy()
-        If AppSettings.ProxyEnable Then
-            Dim port As Integer = AppSettings.ProxyPort
-            GMapProvider.WebProxy = New System.Net.WebProxy(AppSettings.ProxyServer, port)
+        If My.Settings.ProxyEnabled Then
+            Dim port As Integer = My.Settings.ProxyPort
+            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, port)
             GMap1.ReloadMap()
         Else
             GMapProvider.WebProxy = Nothing

@@ -68,7 +68,10 @@ Public Class Form1StartTests
 
         Dim Shown As Object() = Nothing
         FormDriver.OnOpen(Of OtherSettings)(Sub(Dialog) Shown = {Dialog.FlagGrid.Rows(1).Cells(1).Value, Dialog.FlagGrid.Rows(1).Cells(2).Value, Dialog.FlagGrid.Rows(7).Cells(3).Value, Dialog.X2UpdateFreqNUD.Value, Dialog.WhiteLapsNUD.Value, Dialog.OrbitsKeepConnectedCB.Checked})
-        OpenMain().SettingsToolStripMenuItem.PerformClick()
+        Dim Restarted As Form1 = OpenMain()
+        Restarted.SettingsToolStripMenuItem.PerformClick()
+        ' Keep connected started Orbits at load; stop it so it dials no later test's feed.
+        Restarted.OrbitsMaster.Connect("0.0.0.0")
         Assert.Null(FormDriver.Failure)
         Assert.Equal(New Object() {True, CByte(5), CByte(30), 20D, 3D, True}, Shown)
     End Sub

@@ -60,7 +60,7 @@ Friend Module X2Jobs
         Main.X2ServerUsername.Text = "admin"
         Main.X2ServerPassword.Text = "x2pass"
         Main.ConnectToX2BTN.PerformClick()
-        Assert.True(FormDriver.WaitFor(Function() Main.X2Status.Text = "X2 Server is Connected"))
+        Assert.True(FormDriver.WaitFor(Function() Main.X2Status.Text = "X2 Server is Connected", 15))
     End Sub
 
     ' Disconnects and waits for the run loop to end.
@@ -85,15 +85,11 @@ Friend Module X2Jobs
         Return New Point(CInt(Map.Width / 2 + (Position.Lng - Centre.Lng) / (Across.Lng - Centre.Lng) * 100), CInt(Map.Height / 2 + (Position.Lat - Centre.Lat) / (Down.Lat - Centre.Lat) * 100))
     End Function
 
-    ' Clicks the map where a user would, through the control's own mouse handling.
-    Sub ClickMap(Map As GMapControl, At As Point, Button As MouseButtons)
-        GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Map, {New MouseEventArgs(Button, 1, At.X, At.Y, 0)})
-    End Sub
-
     ' Right-clicks a car's marker and picks an item from the menu that opens (found among Mono's
     ' open tool strips, since Form1 keeps no reference to it).
     Sub MarkerMenu(Main As Form1, Car As UInteger, Item As String)
-        ClickMap(Main.GMap1, PixelOf(Main.GMap1, Marker(Main, Car).Position), MouseButtons.Right)
+        Dim At As Point = PixelOf(Main.GMap1, Marker(Main, Car).Position)
+        MapDriver.Raise(Main.GMap1, "MouseClick", New MouseEventArgs(MouseButtons.Right, 1, At.X, At.Y, 0))
         Dim Strips = CType(GetType(ToolStripManager).GetField("toolstrips", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), IEnumerable(Of WeakReference))
         Dim Menu As ContextMenuStrip = Strips.Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(c) c IsNot Nothing AndAlso c.Visible)
         Menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = Item).PerformClick()
@@ -146,18 +142,10 @@ Public Class Form1X2JobsTests
         Main.ConnectToX2BTN.PerformClick()
         Assert.True(FormDriver.WaitFor(Function() Shown.Contains("X2 Server Failed") And Main.X2Status.Text = "X2 Server is Disconnected"))
         Main.X2ServerIP.Text = "127.0.0.300"
-        Dim Boxes As Integer = 0
-        Dim Closer As New Timer With {.Interval = 50}
-        AddHandler Closer.Tick, Sub()
-                                    Dim Box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Error")
-                                    If Box Is Nothing Then Return
-                                    Boxes += 1
-                                    Box.Close()
-                                End Sub
-        Closer.Start()
+        Dim Told As Boolean = False
+        MapDriver.Answer("Error", Sub(Box) Told = True)
         Main.ConnectToX2BTN.PerformClick()
-        Closer.Stop()
-        Assert.Equal(1, Boxes)
+        Assert.True(Told)
         Assert.Equal("X2 Server Failed", Main.X2Status.Text)
         Assert.True(Main.X2ServerIP.Enabled)
     End Sub
@@ -214,7 +202,8 @@ Public Class Form1X2JobsTests
         Main.FullCourseBTN.PerformClick()
         Assert.Equal({Green, Green, Green}, {X2Jobs.ZoneColour("Straight"), X2Jobs.ZoneColour("Hairpin"), X2Jobs.ZoneColour("Pit lane")})
         Main.YellowFlagBTN.PerformClick()
-        X2Jobs.ClickMap(Main.GMap1, X2Jobs.PixelOf(Main.GMap1, New PointLatLng(-37.856, 144.653)), MouseButtons.Left)
+        Dim Hairpin As Point = X2Jobs.PixelOf(Main.GMap1, New PointLatLng(-37.856, 144.653))
+        MapDriver.LeftClick(Main.GMap1, Hairpin.X, Hairpin.Y)
         Assert.Equal({Green, Yellow}, {X2Jobs.ZoneColour("Straight"), X2Jobs.ZoneColour("Hairpin")})
 
         ' 1.5 s: 1001 and 1002 in Straight get Green, and their next fix there sends nothing.

@@ -280,6 +280,7 @@ Public Class Form1
         X2Master.SetTimeouts(AppSettings.Timeouts)
         X2Master.SetEnabled(AppSettings.AutoFlag)
         X2Master.SetRefreshRate(AppSettings.X2UpdateFreq)
+        X2Master.SetSingleCar(Not AppSettings.FullCourse, AppSettings.WhiteLaps)
         OrbitsMaster.KeepConnectionAlive(AppSettings.OrbitsKeepConnected)
         If AppSettings.OrbitsKeepConnected = True Then
             OrbitsMaster.Connect(AppSettings.OrbitsIP)

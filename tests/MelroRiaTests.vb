@@ -201,4 +201,11 @@ Public Class MelroRiaTests
         Assert.Equal(New Size(80, 80), classMarker.Size)
         Assert.Contains(Enumerable.Range(0, 6400), Function(i) classMarker.GetPixel(i Mod 80, i \ 80).R < 128)
     End Sub
+
+    <Fact>
+    Public Sub MyIPv4IsAnIPv4AddressOfThisMachine()
+        Dim Address As IPAddress = PRIRIMEXNetwork.Network_MyIPv4()
+        Assert.Equal(AddressFamily.InterNetwork, Address.AddressFamily)
+        Assert.True(IPAddress.IsLoopback(Address) OrElse Dns.GetHostAddresses(Dns.GetHostName()).Contains(Address))
+    End Sub
 End Class

@@ -280,6 +280,7 @@ Public Class Form1
         X2Master.SetTimeouts(AppSettings.Timeouts)
         X2Master.SetEnabled(AppSettings.AutoFlag)
         X2Master.SetRefreshRate(AppSettings.X2UpdateFreq)
+        X2Master.SetSingleCar(Not AppSettings.FullCourse, AppSettings.WhiteLaps)
         OrbitsMaster.KeepConnectionAlive(AppSettings.OrbitsKeepConnected)
         If AppSettings.OrbitsKeepConnected = True Then
             OrbitsMaster.Connect(AppSettings.OrbitsIP)
@@ -911,7 +912,7 @@ Public Class Form1
             ' This depends on X2Connection throwing with exactly this message text.
             If ex.Message = "Server IP is Invalid" Then
                 MsgBox("Invalid IP Address!", MsgBoxStyle.Exclamation, "Error")
-                X2Info(0)
+                X2Info(3)
             Else
                 ErrorLog.WriteEx(ex)
             End If
@@ -1026,7 +1027,7 @@ Public Class Form1
     Private Sub MapPresetSave_Click(sender As Object, e As EventArgs) Handles MapPresetSave.Click
 
         Dim Item1 As New ListViewItem("Test")
-        LogWindow.LogList.Items.Add(Item1)
+        LogWindow.ListView1.Items.Add(Item1)
 
     End Sub
 
@@ -1405,9 +1406,9 @@ Public Class Form1
     ''' reloaded so tiles are fetched through it.
     ''' </summary>
     Private Sub UpdateProxy()
-        If AppSettings.ProxyEnable Then
-            Dim port As Integer = AppSettings.ProxyPort
-            GMapProvider.WebProxy = New System.Net.WebProxy(AppSettings.ProxyServer, port)
+        If My.Settings.ProxyEnabled Then
+            Dim port As Integer = My.Settings.ProxyPort
+            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, port)
             GMap1.ReloadMap()
         Else
             GMapProvider.WebProxy = Nothing

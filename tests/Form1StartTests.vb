@@ -11,40 +11,30 @@ Public Class Form1StartTests
         Directory.Delete(AppData, True)
     End Sub
 
-    Private Function DataFile(ParamArray Names As String()) As String
-        Return Path.Combine({Registration._FileLocation.Replace("\", "/")}.Concat(Names).ToArray())
-    End Function
-
-    Private Function OpenMain() As Form1
-        Dim Main As New Form1 With {.Registration = Registration, .ErrorLog = Registration.ErrorLog}
-        Main.Show()
-        Return Main
-    End Function
-
     <Fact>
     Public Sub OpensOnAFreshMachineWithSettingsFileAndClassImages()
-        Dim Main As Form1 = OpenMain()
-        Dim Saved As SelviBexSettings = Objects.LoadObject(DataFile("AppSettings.dat"))
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
+        Dim Saved As SelviBexSettings = Objects.LoadObject(OwnAppData.DataFile(Registration, "AppSettings.dat"))
         Assert.Equal("1.0.0.0", Saved.Version)
         Assert.False(Saved.NeedsUpdate("1.0.0.0"))
         Assert.True(Saved.NeedsUpdate("1.1.0.0"))
-        Assert.True(File.Exists(DataFile("CarIcons", "GT.png")))
+        Assert.True(File.Exists(OwnAppData.DataFile(Registration, "CarIcons", "GT.png")))
         Assert.Equal("X2 Server is Disconnected", Main.X2Status.Text)
     End Sub
 
     <Fact>
     Public Sub AnOutdatedSettingsFileIsRebuilt()
         Dim Old As New SelviBexSettings With {.Version = "0.9.0.0", .ServerIP = "127.0.0.1", .TrackList = New List(Of Maps)}
-        Directory.CreateDirectory(DataFile())
-        Objects.SaveObject(DataFile("AppSettings.dat"), Old)
-        Dim Main As Form1 = OpenMain()
+        Directory.CreateDirectory(OwnAppData.DataFile(Registration))
+        Objects.SaveObject(OwnAppData.DataFile(Registration, "AppSettings.dat"), Old)
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Assert.Equal("", Main.X2ServerIP.Text)
-        Assert.Equal("1.0.0.0", Objects.LoadObject(DataFile("AppSettings.dat")).Version)
+        Assert.Equal("1.0.0.0", Objects.LoadObject(OwnAppData.DataFile(Registration, "AppSettings.dat")).Version)
     End Sub
 
     <Fact>
     Public Sub SettingsDialogAppliesAndKeepsItsValuesAcrossARestart()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         FormDriver.OnOpen(Of OtherSettings)(Sub(Dialog)
                                                  Dialog.FlagGrid.Rows(1).Cells(1).Value = True
                                                  Dialog.FlagGrid.Rows(1).Cells(2).Value = CByte(5)
@@ -57,7 +47,7 @@ Public Class Form1StartTests
                                              End Sub)
         Main.SettingsToolStripMenuItem.PerformClick()
         Assert.Null(FormDriver.Failure)
-        Dim Saved As SelviBexSettings = Objects.LoadObject(DataFile("AppSettings.dat"))
+        Dim Saved As SelviBexSettings = Objects.LoadObject(OwnAppData.DataFile(Registration, "AppSettings.dat"))
         Assert.True(Saved.AutoFlag(1))
         Assert.Equal(CByte(5), Saved.Brightness(1))
         Assert.Equal(CByte(30), Saved.Timeouts(7))
@@ -68,7 +58,7 @@ Public Class Form1StartTests
 
         Dim Shown As Object() = Nothing
         FormDriver.OnOpen(Of OtherSettings)(Sub(Dialog) Shown = {Dialog.FlagGrid.Rows(1).Cells(1).Value, Dialog.FlagGrid.Rows(1).Cells(2).Value, Dialog.FlagGrid.Rows(7).Cells(3).Value, Dialog.X2UpdateFreqNUD.Value, Dialog.WhiteLapsNUD.Value, Dialog.OrbitsKeepConnectedCB.Checked})
-        Dim Restarted As Form1 = OpenMain()
+        Dim Restarted As Form1 = X2Jobs.OpenMain(Registration)
         Restarted.SettingsToolStripMenuItem.PerformClick()
         ' Keep connected started Orbits at load; stop it so it dials no later test's feed.
         Restarted.OrbitsMaster.Connect("0.0.0.0")
@@ -81,9 +71,9 @@ Public Class Form1StartTests
         Dim Splash As New SplashScreen()
         Splash.Show()
         Splash.Close()
-        OpenMain().CheckForUpdatesToolStripMenuItem.PerformClick()
-        Assert.True(FormDriver.WaitFor(Function() File.Exists(DataFile("AutoUpdater.log")), 10))
-        Assert.Contains("Process=SelviBex", File.ReadAllText(DataFile("AutoUpdater.log")))
+        X2Jobs.OpenMain(Registration).CheckForUpdatesToolStripMenuItem.PerformClick()
+        Assert.True(FormDriver.WaitFor(Function() File.Exists(OwnAppData.DataFile(Registration, "AutoUpdater.log")), 10))
+        Assert.Contains("Process=SelviBex", File.ReadAllText(OwnAppData.DataFile(Registration, "AutoUpdater.log")))
     End Sub
 
     <Fact>
@@ -96,7 +86,7 @@ Public Class Form1StartTests
         Dim OldPath As String = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", Shell & ":" & OldPath)
         Try
-            OpenMain().OpenClassImagesFolderToolStripMenuItem.PerformClick()
+            X2Jobs.OpenMain(Registration).OpenClassImagesFolderToolStripMenuItem.PerformClick()
             Assert.True(FormDriver.WaitFor(Function() File.Exists(Path.Combine(Shell, "listed.txt")) AndAlso File.ReadAllText(Path.Combine(Shell, "listed.txt")).Contains("GT.png"), 10))
         Finally
             Environment.SetEnvironmentVariable("PATH", OldPath)

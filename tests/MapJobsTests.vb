@@ -71,16 +71,6 @@ Public Class MapJobsTests
         Directory.Delete(AppData, True)
     End Sub
 
-    Private Function DataFile(Name As String) As String
-        Return Path.Combine(Registration._FileLocation.Replace("\", "/"), Name)
-    End Function
-
-    Private Function OpenMain() As Form1
-        Dim Main As New Form1 With {.Registration = Registration, .ErrorLog = Registration.ErrorLog}
-        Main.Show()
-        Return Main
-    End Function
-
     ' A GPS fix as X2Connection hands it on to the notify list Form1 joined.
     Private Sub Fix(Main As Form1, Transponder As UInt32, Lat As Double, Lng As Double)
         Dim Fixes As New List(Of RfTransponderGpsInfo) From {New RfTransponderGpsInfo With {.RfTransponderId = Transponder, .Latitude = Lat, .Longitude = Lng}}
@@ -95,14 +85,14 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ProviderAndTypeChangeTheMapAndAreKeptAcrossARestart()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Assert.Same(GoogleMapProvider.Instance, Main.GMap1.MapProvider)
         Main.MapProvider.SelectedIndex = 1
         Main.MapType.SelectedIndex = 2
         Assert.Same(BingHybridMapProvider.Instance, Main.GMap1.MapProvider)
         Main.Close()
 
-        Main = OpenMain()
+        Main = X2Jobs.OpenMain(Registration)
         Assert.Equal(1, Main.MapProvider.SelectedIndex)
         Assert.Equal(2, Main.MapType.SelectedIndex)
         Assert.Same(BingHybridMapProvider.Instance, Main.GMap1.MapProvider)
@@ -110,7 +100,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ZoomButtonsAndWheelZoomTheMapAndTheBearingWraps()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Main.MapZoomIn.PerformClick()
         Assert.Equal(3, Main.GMap1.Zoom)
         Raise(Main.GMap1, "MouseWheel", New MouseEventArgs(MouseButtons.None, 0, Main.GMap1.Width \ 2, Main.GMap1.Height \ 2, 120))
@@ -127,7 +117,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ALeftClickOnTheMapPrintsItsPosition()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Main.GMap1.Position = New PointLatLng(-37.8559, 144.6519)
         Main.GMap1.Zoom = 16
         Dim Printed As New StringWriter()
@@ -147,7 +137,7 @@ Public Class MapJobsTests
     ' manager; the test display has none, so only what the two menu items show is checked here.
     <Fact>
     Public Sub FullscreenAndSpectatorHideTheControlsAroundTheMap()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Dim MapWidth As Integer = Main.GMap1.Width
         Main.GoToFullscreenEscToExitToolStripMenuItem.PerformClick()
         Assert.Equal(FormBorderStyle.None, Main.FormBorderStyle)
@@ -167,7 +157,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ClearMapAndShowOnlyNumbersRebuildTheCarsFromTheirNextFix()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Fix(Main, 1001, -37.8561, 144.6522)
         Dim Car As WindowsForms.GMapMarker = CarMarkers(Main).Single()
         Assert.Equal("1001", Car.ToolTipText)
@@ -188,7 +178,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ProxySettingsReachTheMapProviders()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         FormDriver.OnOpen(Of ProxySettings)(Sub(Dialog)
                                                 Dialog.EnableProxy.Checked = True
                                                 Dialog.ProxyServer.Text = "127.0.0.1"
@@ -215,8 +205,8 @@ Public Class MapJobsTests
         Turn.Name = "Turn 1"
         Track.ZoneList.Add(Turn)
         Directory.CreateDirectory(Registration._FileLocation.Replace("\", "/"))
-        Objects.SaveObject(DataFile("AppSettings.dat"), New SelviBexSettings With {.Version = "1.0.0.0", .FileLocation = DataFile("AppSettings.dat"), .TrackList = New List(Of Maps) From {New Maps With {.Name = "Sandown"}, Track}})
-        Dim Main As Form1 = OpenMain()
+        Objects.SaveObject(OwnAppData.DataFile(Registration, "AppSettings.dat"), New SelviBexSettings With {.Version = "1.0.0.0", .FileLocation = OwnAppData.DataFile(Registration, "AppSettings.dat"), .TrackList = New List(Of Maps) From {New Maps With {.Name = "Sandown"}, Track}})
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Assert.Equal({"Sandown", "Calder"}, Main.MapPresetList.Items.Cast(Of String))
         Assert.Empty(Main.ZonelistCB.Items)
 
@@ -239,7 +229,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ExitClosesTheMainWindow()
-        Dim Main As Form1 = OpenMain()
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
         Main.ExitToolStripMenuItem.PerformClick()
         Assert.True(Main.IsDisposed)
     End Sub

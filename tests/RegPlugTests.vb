@@ -23,6 +23,11 @@ Friend Module OwnAppData
         Return Registration
     End Function
 
+    ' A file in the registration's folder, which the program names with backslashes.
+    Function DataFile(Registration As RegPlug, ParamArray Names As String()) As String
+        Return Path.Combine({Registration._FileLocation.Replace("\", "/")}.Concat(Names).ToArray())
+    End Function
+
     Function LogText(Registration As RegPlug) As String
         Dim LogFile As String = Path.Combine(Registration._FileLocation, "SelviBex.log")
         Return If(File.Exists(LogFile), File.ReadAllText(LogFile), "")

@@ -10,10 +10,6 @@ Public Class SelviBexStartTests
         Directory.Delete(AppData, True)
     End Sub
 
-    Private Function DataFile(Registration As RegPlug, Name As String) As String
-        Return Path.Combine(Registration._FileLocation.Replace("\", "/"), Name)
-    End Function
-
     <Fact>
     Public Sub SplashShowsTheProgramAndLeadsToRegistrationWithoutALicence()
         Dim Splash As New SplashScreen()
@@ -22,8 +18,8 @@ Public Class SelviBexStartTests
         Assert.Equal("SelviBex", Splash.ApplicationTitle.Text)
         Assert.Equal("Licenced To: ", Splash.LicencedLabel.Text)
         Dim Registration As RegPlug = OwnAppData.NewRegistration()
-        Assert.Contains("Process=SelviBex", File.ReadAllText(DataFile(Registration, "update.ini")))
-        Assert.True(File.Exists(DataFile(Registration, "AutoUpdater.exe")))
+        Assert.Contains("Process=SelviBex", File.ReadAllText(OwnAppData.DataFile(Registration, "update.ini")))
+        Assert.True(File.Exists(OwnAppData.DataFile(Registration, "AutoUpdater.exe")))
 
         Assert.True(FormDriver.WaitFor(Function() FormDriver.OpenForm(Of RegisterApp)() IsNot Nothing))
         Assert.True(Splash.IsDisposed)

@@ -92,4 +92,13 @@ Public Class Form1StartTests
             Environment.SetEnvironmentVariable("PATH", OldPath)
         End Try
     End Sub
+    <Fact>
+    Public Sub SystemInfoShowsTheLoadedLicence()
+        Registration._LoadedRegKey = New RegPlug.RegistrationKey With {.Licenced = "01/02/2026", .Expiry = "15/03/2026", .DisplayName = "Test Holder"}
+        Dim Shown As String() = Nothing
+        FormDriver.OnOpen(Of SystemInfo)(Sub(Dialog) Shown = {Dialog.UsernameLB.Text, Dialog.SerialLB.Text, Dialog.ActDateLB.Text, Dialog.ExpDateLB.Text})
+        X2Jobs.OpenMain(Registration).SystemInfoBTN.PerformClick()
+        Assert.Null(FormDriver.Failure)
+        Assert.Equal({"Test Holder", Registration.ReturnID(), Registration.LicencedDate(), Registration.ExpiryDate()}, Shown)
+    End Sub
 End Class

@@ -20,6 +20,7 @@ Public Class MelroRiaTests
         Process.Start("chmod", "+x " & exe).WaitForExit(5000)
         Dim p As Process = Process.Start(exe, "30")
         Try
+            Assert.True(FormDriver.WaitFor(Function() Process.GetProcessesByName(name).Length > 0))
             KillProcess(name)
             Assert.True(p.WaitForExit(5000))
         Finally

@@ -8,6 +8,9 @@ Imports FenteTia
 ' OrbitsConnection always dials port 50000, so every test using it runs in this collection.
 <Collection("Orbits feed on 127.0.0.1:50000")>
 Public Class OrbitsConnectionTests
+    Public Sub New()
+        Application.DoEvents() ' opens the display first, as X2ConnectionTests does
+    End Sub
 
     Private Shared Function WaitFor(Condition As Func(Of Boolean), Seconds As Integer) As Boolean
         Dim Deadline As Date = Now.AddSeconds(Seconds)

@@ -7,6 +7,7 @@ Friend Module OwnAppData
     ' Points the application-data folder at a fresh temporary folder (Mono reads XDG_CONFIG_HOME),
     ' so no run touches the user's, and runs the program's en-AU culture.
     Function Use() As String
+        Application.DoEvents() ' opens the display first, as X2ConnectionTests does
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "SelviBexTests-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)

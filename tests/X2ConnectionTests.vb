@@ -11,6 +11,9 @@ Imports MylapsSDK.OnboardFeed
 Public Class X2ConnectionTests
 
     Public Sub New()
+        ' Opens the display before any run loop starts: under Mono, a first open while X2 threads
+        ' ran sometimes found no display.
+        Application.DoEvents()
         Dim Folder As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(Folder, "stubs", "MylapsSDK", "sample-scenario.txt"))
             Folder = Path.GetDirectoryName(Folder.TrimEnd(Path.DirectorySeparatorChar))

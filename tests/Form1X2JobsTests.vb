@@ -301,9 +301,10 @@ Public Class Form1OrbitsJobsTests
         Dim Orbits = ConnectOrbits()
         Main.EnableOrbits.Checked = True
         Main.FollowLeaderCB.Checked = True
-        Send(Orbits, "$A,""B12"",""12"",1002,""Bob"",""Ray"",""AUS"",5", "$G,1,""B12"",3,""00:05:00.000""")
         X2Jobs.Connect(Main)
-        ' Bob's second fix (1.5 s) brings the map to his car.
+        ' Orbits names the leader by his main transponder; his car is followed by its RF transponder.
+        Send(Orbits, "$A,""B12"",""12"",5002,""Bob"",""Ray"",""AUS"",5", "$G,1,""B12"",3,""00:05:00.000""")
+        ' Bob's next fix brings the map to his car.
         Assert.True(FormDriver.WaitFor(Function() X2Jobs.Marker(Main, 1002) IsNot Nothing AndAlso Main.GMap1.Position = X2Jobs.Marker(Main, 1002).Position))
     End Sub
 End Class

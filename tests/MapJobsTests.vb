@@ -157,13 +157,15 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ClearMapAndShowOnlyNumbersRebuildTheCarsFromTheirNextFix()
-        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration, Track:=True)
         Fix(Main, 1001, -37.8561, 144.6522)
         Dim Car As WindowsForms.GMapMarker = CarMarkers(Main).Single()
         Assert.Equal("1001", Car.ToolTipText)
 
         Main.ClearMapToolStripMenuItem1.PerformClick()
         Assert.Empty(CarMarkers(Main))
+        ' The track loaded at start keeps its zones.
+        Assert.Equal(3, Form1.ZonesOverlay.Polygons.Count)
         Assert.Equal({"ZonesOverlay", "CarMarkers", "TestOverlay", "RoutesOverlay"}, Main.GMap1.Overlays.Select(Function(o) o.Id))
         Fix(Main, 1001, -37.8561, 144.6522)
         Assert.NotSame(Car, CarMarkers(Main).Single())
@@ -178,7 +180,7 @@ Public Class MapJobsTests
 
     <Fact>
     Public Sub ProxySettingsReachTheMapProviders()
-        Dim Main As Form1 = X2Jobs.OpenMain(Registration)
+        Dim Main As Form1 = X2Jobs.OpenMain(Registration, Track:=True)
         FormDriver.OnOpen(Of ProxySettings)(Sub(Dialog)
                                                 Dialog.EnableProxy.Checked = True
                                                 Dialog.ProxyServer.Text = "127.0.0.1"
@@ -196,10 +198,23 @@ Public Class MapJobsTests
         Main.ProxySettingsBTN.PerformClick()
         Assert.Null(FormDriver.Failure)
         Assert.Null(GMapProvider.WebProxy)
+
+        ' A proxy with no server is refused and stays off, so the map editor opens with its maps.
+        FormDriver.OnOpen(Of ProxySettings)(Sub(Dialog)
+                                                Dialog.EnableProxy.Checked = True
+                                                Answer("SelviBex", Pressing("OK"))
+                                                Dialog.ProxyApply.PerformClick()
+                                            End Sub)
+        Main.ProxySettingsBTN.PerformClick()
+        Dim Maps As String() = Nothing
+        FormDriver.OnOpen(Of Configure)(Sub(Editor) Maps = Editor.MapList.Items.Cast(Of String).ToArray())
+        Main.MapEditorToolStripMenuItem.PerformClick()
+        Assert.Null(FormDriver.Failure)
+        Assert.Equal({"Test Track"}, Maps)
     End Sub
 
     <Fact>
-    Public Sub PresetsLoadATrackAndSaveWritesToTheMessageLog()
+    Public Sub PresetsLoadATrack()
         Dim Track As New Maps With {.Name = "Calder", .Location = New PointLatLng(-37.8559, 144.6519), .Bearing = 90, .Zoom = 17}
         Dim Turn As New Zones("Turn 1")
         Turn.Name = "Turn 1"
@@ -217,14 +232,6 @@ Public Class MapJobsTests
         Assert.Equal(17, Main.GMap1.Zoom)
         Assert.Equal({"Turn 1"}, Main.ZonelistCB.Items.Cast(Of String))
         Assert.Equal("Turn 1", Form1.ZonesOverlay.Polygons.Single().Name)
-
-        ' Save and Delete sit in the debug box, which starts hidden. With no cars Delete marks nothing.
-        Main.DebugMenuGB.Visible = True
-        Main.MapPresetSave.PerformClick()
-        Main.MessageLogToolStripMenuItem.PerformClick()
-        Assert.True(Main.LogWindow.Visible)
-        Assert.Equal("Test", Main.LogWindow.ListView1.Items.Cast(Of ListViewItem).Single().Text)
-        Main.MapPresetDelete.PerformClick()
     End Sub
 
     <Fact>

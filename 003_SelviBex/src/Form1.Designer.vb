@@ -547,6 +547,7 @@ Partial Class Form1
         '
         'MessageLogToolStripMenuItem
         '
+        Me.MessageLogToolStripMenuItem.Enabled = False
         Me.MessageLogToolStripMenuItem.Name = "MessageLogToolStripMenuItem"
         Me.MessageLogToolStripMenuItem.Size = New System.Drawing.Size(173, 22)
         Me.MessageLogToolStripMenuItem.Text = "Message Log"

@@ -287,8 +287,6 @@ Public Class Form1
         End If
 
 
-        LoadList()
-
         DroppedMsgLB.View = View.Details
         DroppedMsgLB.GridLines = True
         DroppedMsgLB.FullRowSelect = True
@@ -1514,12 +1512,14 @@ Public Class Form1
         End If
     End Sub
     ''' <summary>
-    ''' A transponder number that does not parse as a UInt32 leaves the followed car unchanged.
+    ''' The followed car becomes the RF transponder of the competitor with this transponder. A
+    ''' number that does not parse as a UInt32, or matches no competitor, leaves it unchanged.
     ''' </summary>
     Public Sub UpdateLeader(TransponderNo As String)
         Dim TempNum As UInt32 = &HFFFFFFFFUI
         If UInt32.TryParse(TransponderNo, TempNum) Then
-            FollowedRacelink = TempNum
+            Dim RfTransponder = X2Master.GetCompetitorsRFTransponder(TempNum)
+            If RfTransponder IsNot Nothing Then FollowedRacelink = RfTransponder
         End If
     End Sub
 

@@ -17,8 +17,6 @@ Public Class ProxySettings
 
     Private Sub ProxyApply_Click(sender As Object, e As EventArgs) Handles ProxyApply.Click
 
-        My.Settings.ProxyEnabled = EnableProxy.Checked
-
         ' Turning the proxy off clears server and port, so switching off alone counts as a change.
         If EnableProxy.Checked = False Then
 
@@ -43,6 +41,7 @@ Public Class ProxySettings
 
         End If
 
+        My.Settings.ProxyEnabled = EnableProxy.Checked
         My.Settings.Save()
 
         ' OK tells the caller something differs from the snapshot; No means every value is

@@ -47,6 +47,7 @@ Public Class OrbitsConnectionTests
         Orbits.ClassNotify.Add(Sub(s) Got.Enqueue("C:" & s))
         Orbits.QualNotify.Add(Sub(s) Got.Enqueue("H:" & s))
         Orbits.IntNotify.Add(Sub(s) Got.Enqueue("I:" & s))
+        Orbits.PassingNotify.Add(Sub(s) Got.Enqueue("J:" & s))
         WatchStates(Orbits, States)
         Try
             Assert.True(Orbits.Connect("127.0.0.1"))
@@ -74,6 +75,7 @@ Public Class OrbitsConnectionTests
                     "G:1,1234BE,14,01:12:47.872,",
                     "Leader:52474",
                     "H:2,1234BE,3,00:02:17.872,",
+                    "J:1234BE,00:02:03.826,01:42:17.672,",
                     "White:14,52474,Green "}
                 Assert.True(WaitFor(Function() Got.Count >= Expected.Length, 5))
                 Assert.Equal(Expected, Got.ToArray())

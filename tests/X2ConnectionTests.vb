@@ -341,10 +341,13 @@ Public Class X2ConnectionTests
         X2.X2NotifyDevice.Add(Sub(L) Got.Enqueue("devices " & L.Count))
         X2.X2NotifyIOTerminal.Add(Sub(L) Got.Enqueue("terminals " & L.Count))
         X2.X2NotifySystem.Add(Sub(L) Got.Enqueue("setup " & L(0).GetSport()))
+        X2.X2NotifyMessageReceived.Add(Sub(L) Got.Enqueue("message " & New ReceivedOnboardFeedMessage(L(0)).TransponderId))
         Dim States = Start(X2)
         Try
             Assert.True(WaitFor(Function() Got.Contains("io 8 2 True")))
-            Assert.Equal({"setup 3", "devices 2", "loops 2", "terminals 2", "gps 1001 -37.8561", "speed 1001 True", "gps 1002 -37.8557", "speed 1002 False", "passing 2", "io 8 1 True", "io 8 2 True"}, Got.ToArray())
+            Assert.True(X2.InsertCANMessage(1002, False, 291, New Byte() {1}, 120))
+            Assert.True(WaitFor(Function() Got.Contains("message 1002")))
+            Assert.Equal({"setup 3", "devices 2", "loops 2", "terminals 2", "gps 1001 -37.8561", "speed 1001 True", "gps 1002 -37.8557", "speed 1002 False", "passing 2", "io 8 1 True", "io 8 2 True", "message 1002"}, Got.ToArray())
             Assert.Equal("subscriber failed", Assert.Single(Errors).Message)
         Finally
             [Stop](X2, States)

@@ -339,7 +339,7 @@ Public Class OrbitsConnection
         For e = 0 To J_Message.Count - 1
             J_Message(e) = J_Message(e).Replace(Chr(34), "")
         Next
-        FormatedMessage = J_Message(1) & "," & J_Message(2) & "," & J_Message(3) & ","
+        FormatedMessage = J_Message(1) & "," & J_Message(3) & "," & J_Message(5) & ","
 
         For Each A In PassingNotify
             A.Invoke(FormatedMessage)

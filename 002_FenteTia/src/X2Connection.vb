@@ -70,7 +70,7 @@ Partial Public Class X2Connection
     ' Declare the delegate function with a consistent signature
     Public Property X2LogErrors As New List(Of Action(Of Exception, EventLogEntryType))
     Public Property X2LogInfo As New List(Of Action(Of String, EventLogEntryType))
-    Public Property X2NotifyMessageReceived As New List(Of Action(Of CANMessage))
+    Public Property X2NotifyMessageReceived As New List(Of Action(Of List(Of CANMessage)))
     Public Property X2NotifyPassingTrigger As New List(Of Action(Of List(Of PassingTrigger)))
     Public Property X2NotifyCANMessage As New List(Of Action(Of List(Of CANMessage)))
     Public Property X2NotifyRfTransponderSpeedInfo As New List(Of Action(Of List(Of RfTransponderSpeedInfo)))

@@ -100,10 +100,8 @@ Namespace MylapsSDK.OnboardFeed
     ''' </summary>
     Public Class OnboardFeedAck
         Friend Const FirstType As UInt16 = 496
-        Friend ReadOnly SequenceNumber As Integer
 
         Public Sub New(ByVal message As ReceivedOnboardFeedMessage)
-            SequenceNumber = message.Type - FirstType
         End Sub
     End Class
 End Namespace

@@ -128,7 +128,9 @@ Public Class MapJobsTests
         Finally
             Console.SetOut(Before)
         End Try
-        Dim LatLng As Double() = Printed.ToString().Trim().Split(","c).Select(Function(s) Double.Parse(s)).ToArray()
+        ' Threads left by earlier tests may print meanwhile; the click prints the one line of two numbers.
+        Dim Line As String = Printed.ToString().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Single(Function(l) Text.RegularExpressions.Regex.IsMatch(l, "^-?[\d.]+, -?[\d.]+ $"))
+        Dim LatLng As Double() = Line.Split(","c).Select(Function(s) Double.Parse(s)).ToArray()
         Assert.Equal(-37.8559, LatLng(0), 4)
         Assert.Equal(144.6519, LatLng(1), 4)
     End Sub

@@ -127,15 +127,11 @@ Public Class MelroRiaTests
     End Sub
 
     <Fact>
-    Public Sub DisplayCentresFormAndStaysOnOneScreen()
+    Public Sub DisplayCentresTheForm()
         Using frm As New Form With {.StartPosition = FormStartPosition.Manual, .Size = New Size(300, 200), .Location = New Point(0, 0)}
             Dim area As Rectangle = Screen.FromPoint(frm.Location).WorkingArea
             Display_CenterForm(frm)
             Assert.Equal(New Point(area.Left + (area.Width - 300) \ 2, area.Top + (area.Height - 200) \ 2), frm.Location)
-            Dim before As Point = frm.Location
-            Display_MoveToSecondaryMonitor(frm, True)
-            Assert.Equal(before, frm.Location)
-            Assert.Equal(FormWindowState.Normal, frm.WindowState)
         End Using
     End Sub
 

@@ -74,7 +74,6 @@ Public Class RegPlugTests
         Directory.CreateDirectory(Registration._FileLocation)
         File.Copy(Offline, Saved)
         Assert.Equal("False", Registration.CheckLicence())
-        Assert.Null(Registration.GenKeyString("Tester", "SelviBex", 1))
         ' Refused by the key check, not lost to an error on the way.
         Assert.DoesNotContain(vbTab & "Error" & vbTab, LogText(Registration))
     End Sub

@@ -12,6 +12,7 @@ Public Class SelviBexStartTests
 
     <Fact>
     Public Sub SplashShowsTheProgramAndLeadsToRegistrationWithoutALicence()
+        Global.SelviBex.My.MySettings.Default.LastBoot = ""
         Dim Splash As New SplashScreen()
         Splash.Show()
         Assert.Equal("Version: 1.0.0.0", Splash.VersionLB.Text)

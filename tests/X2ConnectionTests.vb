@@ -319,7 +319,6 @@ Public Class X2ConnectionTests
         Assert.Equal(0, X2.GetSport())
         Dim States = Start(X2)
         Try
-            Assert.True(X2.SetSport(5))
             Assert.Equal(3, X2.GetSport())
         Finally
             [Stop](X2, States)

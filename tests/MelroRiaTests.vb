@@ -162,6 +162,8 @@ Public Class MelroRiaTests
             Assert.Equal({"one.txt"}, FileSystem_GetFileListAsArray(dir, True, ".txt"))
             Assert.True(FileSystem_RenameFilesInFolder(dir, "x_", "_1"))
             Assert.Equal({"x_one_1.txt", "x_two_1.csv"}, Directory.GetFiles(dir).Select(Function(p) Path.GetFileName(p)).OrderBy(Function(x) x))
+            Assert.True(FileSystem_RenameFilesInFolder(dir, "", "", False))
+            Assert.Equal({"x_one_1", "x_two_1"}, Directory.GetFiles(dir).Select(Function(p) Path.GetFileName(p)).OrderBy(Function(x) x))
         Finally
             Directory.Delete(dir, True)
         End Try

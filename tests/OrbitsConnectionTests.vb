@@ -63,8 +63,12 @@ Public Class OrbitsConnectionTests
                     "$G,1,""1234BE"",14,""01:12:47.872""",
                     "$H,2,""1234BE"",3,""00:02:17.872""",
                     "$J,""1234BE"",""00:02:03.826"",""01:42:17.672""") & vbCrLf
+                ' Sent in two reads that split the $A line.
                 Dim Bytes As Byte() = Encoding.ASCII.GetBytes(Feed)
-                Client.GetStream().Write(Bytes, 0, Bytes.Length)
+                Dim Split As Integer = Feed.IndexOf("52474")
+                Client.GetStream().Write(Bytes, 0, Split)
+                Thread.Sleep(300)
+                Client.GetStream().Write(Bytes, Split, Bytes.Length - Split)
                 Dim Expected As String() = {
                     "I:16:36:08.000,12 jan 01,",
                     "B:5,Friday free practice,",

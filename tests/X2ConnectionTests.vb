@@ -73,7 +73,16 @@ Public Class X2ConnectionTests
         Assert.Equal({0, 1}, States.ToArray())
         Assert.Equal({True}, Connected.ToArray())
         Assert.True(X2.IsConnected())
+        ' Connecting again at once: the old run loop ends first, and the new connection streams
+        ' until the next disconnect.
+        X2.Connect("0.0.0.0", "", "")
+        Assert.True(X2.Connect("127.0.0.1", "admin", "x2pass"))
+        Assert.True(WaitFor(Function() States.Where(Function(s) s = 1).Count = 2, 15), "no streaming after reconnecting")
+        Thread.Sleep(500)
+        Assert.True(X2.IsConnected())
         [Stop](X2, States)
+        Thread.Sleep(500)
+        Assert.Equal({0, 1, 0, 1, 2}, States.ToArray())
         Assert.False(X2.IsConnected())
     End Sub
 

@@ -59,6 +59,9 @@ Public Class EmailConnector
             SmtpClient1.Send(msg)
         Catch ex As Exception
             Throw ex
+        Finally
+            msg.Dispose()
+            SmtpClient1.Dispose()
         End Try
 
 

@@ -42,6 +42,12 @@ Public Module RacerCircles
 
         Dim SpecNumstr As String = Number.ToString
         g.DrawString(SpecNumstr, SpecNumFont, NumberBrush, New Point(50, 50), format)
+        g.Dispose()
+        PenCol.Dispose()
+        FlagBrush.Dispose()
+        NumberBrush.Dispose()
+        OldCircleBrush.Dispose()
+        SpecNumFont.Dispose()
         Return bmp
     End Function
 
@@ -60,7 +66,8 @@ Public Module RacerCircles
         Dim NumberBrush As New SolidBrush(Color.Black)
         Dim bmp As New Bitmap(100, 100)
         Dim g As Graphics = Graphics.FromImage(bmp)
-        g.FillEllipse(RandBrush(), 25, 25, 50, 50)
+        Dim CircleBrush As SolidBrush = RandBrush()
+        g.FillEllipse(CircleBrush, 25, 25, 50, 50)
         g.FillEllipse(FlagBrush, 35, 35, 30, 30)
 
         Dim SpecNumFont As Font = New Font("Arial", 20, FontStyle.Bold)
@@ -70,6 +77,12 @@ Public Module RacerCircles
         Dim SpecNumstr As String = Number.ToString
         If ShowOnlyRegNumber Then SpecNumstr = ReturnDigits(Number.ToString)
         g.DrawString(SpecNumstr, SpecNumFont, NumberBrush, New Point(50, 50), format)
+        g.Dispose()
+        PenCol.Dispose()
+        CircleBrush.Dispose()
+        FlagBrush.Dispose()
+        NumberBrush.Dispose()
+        SpecNumFont.Dispose()
         Return bmp
     End Function
     Public Function CreateRacerCircle(image As Image, Number As String, Optional ShowOnlyRegNumber As Boolean = False) As Bitmap
@@ -83,6 +96,9 @@ Public Module RacerCircles
         format.LineAlignment = StringAlignment.Center
         Dim mynum As String = ReturnDigits(Number.ToString)
         g.DrawString(mynum, SpecNumFont, NumberBrush, New Point(40, 40), format)
+        g.Dispose()
+        NumberBrush.Dispose()
+        SpecNumFont.Dispose()
 
         Return bmp
     End Function

@@ -226,8 +226,12 @@ Public Class OrbitsConnection
                 Exit Sub
             End If
             If bytesRead > 0 Then
-                data = System.Text.Encoding.ASCII.GetString(bytes, 0, bytesRead)
+                data = StrIn & System.Text.Encoding.ASCII.GetString(bytes, 0, bytesRead)
                 ResultLines = Split(data, vbCrLf)
+                ' The text after the last CRLF waits in StrIn for the next chunk, so a line that
+                ' spans two reads is dispatched whole.
+                StrIn = ResultLines(ResultLines.Length - 1)
+                ResultLines(ResultLines.Length - 1) = ""
 
                 ' A chunk is split on CRLF and only lines starting with "$" are dispatched. A
                 ' chunk that begins with CRLF is skipped entirely.
@@ -240,6 +244,9 @@ Public Class OrbitsConnection
                     Next
                     ResultLines = Nothing
                 End If
+            Else
+                ' A read of 0 bytes means the server closed the connection, so it drops at once.
+                _DisconnectTimer = Now
             End If
         Catch ex As System.Threading.ThreadAbortException
             SendError(ex, EventLogEntryType.Error)
@@ -251,6 +258,7 @@ Public Class OrbitsConnection
     Private Function Orbits_Connect(IP As String, Port As Integer) As Boolean
         'This method does not have an internal loop, it is implemented on the run who does
         Try
+            StrIn = ""
             OtcpClient = New System.Net.Sockets.TcpClient()
             OtcpClient.Connect(IP, Port)
 
@@ -264,6 +272,7 @@ Public Class OrbitsConnection
         Catch ex As Sockets.SocketException
             'Refused connection, or service not running
             SendError(ex, EventLogEntryType.Error)
+            OtcpClient.Close()
             Return False
         End Try
         Return True

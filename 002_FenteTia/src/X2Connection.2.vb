@@ -727,8 +727,9 @@ Partial Public Class X2Connection
         Dim _String As String = ""
         Select Case state
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING_FAILED ' Connection Trouble.
-                _String = "Trying to connect to the server"
-                _Return = 0
+                _String = "Failed to connect to the server"
+                _Return = 3
+                CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING ' Connection Error.
                 _String = "The connection failed to establish (end-point)"
                 _Return = 3

@@ -34,7 +34,10 @@ Partial Public Class X2Connection
                         _ServerUser = User
                         _ServerPass = Pass
                         X2ThreadRunning = True
-                        X2Thread = New System.Threading.Thread(AddressOf RunLoop)
+                        ' A run loop still ending from a disconnect ends first, so the two never
+                        ' share the MTA.
+                        Dim LastX2Thread As System.Threading.Thread = X2Thread
+                        X2Thread = New System.Threading.Thread(Sub() RunLoop(LastX2Thread))
                         X2Thread.IsBackground = True
                         X2Thread.Start()
                         ' This means the thread is running, not that the server accepted the
@@ -77,10 +80,11 @@ Partial Public Class X2Connection
     ''' This owns the SDK and MTA for the whole life of the connection. Queued competitor, flag,
     ''' light, device, IO and loop changes are applied here.
     ''' </summary>
-    Private Sub RunLoop()
+    Private Sub RunLoop(Optional ByVal LastX2Thread As System.Threading.Thread = Nothing)
         Dim _HasChanges As Boolean
 
         Try
+            If LastX2Thread IsNot Nothing Then LastX2Thread.Join()
             Using X2Sdk = MylapsSDK.Objects.SDK.CreateSDK(_AppName)
                 _mta = X2Sdk.CreateMTA()
                 'Set All Handlers.
@@ -161,7 +165,8 @@ Partial Public Class X2Connection
 
                 _HasChanges = False
 
-                While X2ThreadRunning
+                ' A newer Connect replaces this thread in X2Thread, which ends this loop.
+                While X2ThreadRunning AndAlso X2Thread Is System.Threading.Thread.CurrentThread
                     Try
                         ' Only one of remove, insert or update is applied per pass, in that order,
                         ' so a queued removal delays inserts and updates.
@@ -184,6 +189,7 @@ Partial Public Class X2Connection
                                         _mta.CommitChanges()
                                     End If
                                 Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
                                 End Try
                                 ' The item is removed even when the delete threw, so a failing
                                 ' item is not tried again.
@@ -207,6 +213,7 @@ Partial Public Class X2Connection
                                         _mta.CommitChanges()
                                     End If
                                 Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
                                 End Try
                                 InsertCompetitorsList.RemoveAt(0)
                             ElseIf UpdateCompetitorsList.Count > 0 Then
@@ -235,6 +242,7 @@ Partial Public Class X2Connection
                                         _mta.CommitChanges()
                                     End If
                                 Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
                                 End Try
                                 ' The item is dequeued whether or not the update succeeded.
                                 UpdateCompetitorsList.RemoveAt(0)
@@ -299,10 +307,9 @@ Partial Public Class X2Connection
                             For i As Integer = 0 To 3
                                 ' Turn off if not online yet.
                                 If PitExit(i) Then
-                                    ' Only the time of day is compared. While EndTime is ahead,
-                                    ' the output is switched on once; when EndTime passes, it is
-                                    ' switched off once.
-                                    If EndTime(i).TimeOfDay > TimeOfDay.TimeOfDay Then
+                                    ' While EndTime is ahead, the output is switched on once; when
+                                    ' EndTime passes, it is switched off once.
+                                    If EndTime(i) > Now Then
                                         ' Send the Value if needed.
                                         If Not OutputLastSet(i) Then
                                             SendAllOutputs(_mta, PitExitIO(i), True)
@@ -363,21 +370,23 @@ Partial Public Class X2Connection
                         SyncLock DeviceUpdateListSyncLock
                             If DeviceUpdateList.Count > 0 Then
                                 Dim SetupDevice As SetupDevice = DeviceUpdateList.Item(0)
-                                If SetupDevice._IOTerminal IsNot Nothing Then
-                                    If SetupDevice._Loop IsNot Nothing Then
-                                        _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._Loop, SetupDevice._IOTerminal)
+                                Try
+                                    If SetupDevice._IOTerminal IsNot Nothing Then
+                                        If SetupDevice._Loop IsNot Nothing Then
+                                            _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._Loop, SetupDevice._IOTerminal)
+                                        Else
+                                            _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._IOTerminal)
+                                        End If
                                     Else
-                                        _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._IOTerminal)
+                                        If SetupDevice._Loop IsNot Nothing Then
+                                            _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._Loop)
+                                        Else
+                                            _mta.DeviceContainer.DisconnectDevice(SetupDevice._Device)
+                                        End If
                                     End If
-                                Else
-                                    If SetupDevice._Loop IsNot Nothing Then
-                                        _mta.DeviceContainer.ConnectDevice(SetupDevice._Device, SetupDevice._Loop)
-                                    Else
-                                        _mta.DeviceContainer.DisconnectDevice(SetupDevice._Device)
-                                    End If
-                                End If
-
-
+                                Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
+                                End Try
                                 DeviceUpdateList.RemoveAt(0)
                             End If
                         End SyncLock
@@ -387,40 +396,48 @@ Partial Public Class X2Connection
                             ' Remove items
                             If IORemoveList.Count > 0 Then
                                 Dim RemoveIO As TempIOTerminal = IORemoveList.Item(0)
-                                Dim Found As Objects.IOTerminal = _mta.IOTerminalContainer.Find(RemoveIO.ID)
-                                If Found IsNot Nothing Then
-                                    _mta.IOTerminalContainer.Delete(Found)
-                                    _mta.CommitChanges()
-                                End If
+                                Try
+                                    Dim Found As Objects.IOTerminal = _mta.IOTerminalContainer.Find(RemoveIO.ID)
+                                    If Found IsNot Nothing Then
+                                        _mta.IOTerminalContainer.Delete(Found)
+                                        _mta.CommitChanges()
+                                    End If
+                                Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
+                                End Try
                                 IORemoveList.RemoveAt(0)
                             End If
                             'Add items.
                             If IOAddList.Count > 0 Then
                                 Dim AddIO As TempIOTerminal = IOAddList.Item(0)
-                                Dim Found As Objects.IOTerminal = Nothing
-                                ' An existing ID is updated instead of inserted.
-                                For Each IO As Objects.IOTerminal In _mta.IOTerminalContainer.All
-                                    If IO.ID = AddIO.ID Then
-                                        Found = IO
+                                Try
+                                    Dim Found As Objects.IOTerminal = Nothing
+                                    ' An existing ID is updated instead of inserted.
+                                    For Each IO As Objects.IOTerminal In _mta.IOTerminalContainer.All
+                                        If IO.ID = AddIO.ID Then
+                                            Found = IO
+                                        End If
+                                    Next
+                                    If Found Is Nothing Then
+                                        ' Item does not exist Lets create it.
+                                        Dim IOModifier As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Insert(AddIO.ID)
+                                        If IOModifier IsNot Nothing Then
+                                            IOModifier.SetName(AddIO.Name)
+                                            IOModifier.SetDescription(AddIO.Description)
+                                            _mta.CommitChanges()
+                                        End If
+                                    Else
+                                        ' Item Exists lets change it
+                                        Dim IOEvent As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Update(Found)
+                                        If IOEvent IsNot Nothing Then
+                                            IOEvent.SetName(AddIO.Name)
+                                            IOEvent.SetDescription(AddIO.Description)
+                                            _mta.CommitChanges()
+                                        End If
                                     End If
-                                Next
-                                If Found Is Nothing Then
-                                    ' Item does not exist Lets create it.
-                                    Dim IOModifier As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Insert(AddIO.ID)
-                                    If IOModifier IsNot Nothing Then
-                                        IOModifier.SetName(AddIO.Name)
-                                        IOModifier.SetDescription(AddIO.Description)
-                                        _mta.CommitChanges()
-                                    End If
-                                Else
-                                    ' Item Exists lets change it
-                                    Dim IOEvent As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Update(Found)
-                                    If IOEvent IsNot Nothing Then
-                                        IOEvent.SetName(AddIO.Name)
-                                        IOEvent.SetDescription(AddIO.Description)
-                                        _mta.CommitChanges()
-                                    End If
-                                End If
+                                Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
+                                End Try
                                 IOAddList.RemoveAt(0)
                             End If
                         End SyncLock
@@ -429,43 +446,51 @@ Partial Public Class X2Connection
                             ' Remove items
                             If LoopRemoveList.Count > 0 Then
                                 Dim RemoveIO As TempLoop = LoopRemoveList.Item(0)
-                                Dim Found As Objects.Loop = _mta.LoopContainer.Find(RemoveIO.ID)
-                                If Found IsNot Nothing Then
-                                    _mta.LoopContainer.Delete(Found)
-                                    _mta.CommitChanges()
-                                End If
+                                Try
+                                    Dim Found As Objects.Loop = _mta.LoopContainer.Find(RemoveIO.ID)
+                                    If Found IsNot Nothing Then
+                                        _mta.LoopContainer.Delete(Found)
+                                        _mta.CommitChanges()
+                                    End If
+                                Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
+                                End Try
                                 LoopRemoveList.RemoveAt(0)
                             End If
                             'Add items.
                             If LoopAddList.Count > 0 Then
                                 Dim AddIO As TempLoop = LoopAddList.Item(0)
-                                Dim Found As Objects.Loop = Nothing
-                                For Each IO As Objects.Loop In _mta.LoopContainer.All
-                                    If IO.ID = AddIO.ID Then
-                                        Found = IO
+                                Try
+                                    Dim Found As Objects.Loop = Nothing
+                                    For Each IO As Objects.Loop In _mta.LoopContainer.All
+                                        If IO.ID = AddIO.ID Then
+                                            Found = IO
+                                        End If
+                                    Next
+                                    If Found Is Nothing Then
+                                        ' Item does not exist Lets create it.
+                                        Dim IOModifier As Objects.LoopModifier = _mta.LoopContainer.Insert(AddIO.ID)
+                                        If IOModifier IsNot Nothing Then
+                                            IOModifier.SetName(AddIO.Name)
+                                            IOModifier.SetTwoWayID(AddIO.TwoWayID)
+                                            IOModifier.SetDescription(AddIO.Description)
+                                            IOModifier.SetInPit(False)
+                                            _mta.CommitChanges()
+                                        End If
+                                    Else
+                                        ' Item Exists lets change it
+                                        Dim IOEvent As Objects.LoopModifier = _mta.LoopContainer.Update(Found)
+                                        If IOEvent IsNot Nothing Then
+                                            IOEvent.SetName(AddIO.Name)
+                                            IOEvent.SetTwoWayID(AddIO.TwoWayID)
+                                            IOEvent.SetDescription(AddIO.Description)
+                                            IOEvent.SetInPit(False)
+                                            _mta.CommitChanges()
+                                        End If
                                     End If
-                                Next
-                                If Found Is Nothing Then
-                                    ' Item does not exist Lets create it.
-                                    Dim IOModifier As Objects.LoopModifier = _mta.LoopContainer.Insert(AddIO.ID)
-                                    If IOModifier IsNot Nothing Then
-                                        IOModifier.SetName(AddIO.Name)
-                                        IOModifier.SetTwoWayID(AddIO.TwoWayID)
-                                        IOModifier.SetDescription(AddIO.Description)
-                                        IOModifier.SetInPit(False)
-                                        _mta.CommitChanges()
-                                    End If
-                                Else
-                                    ' Item Exists lets change it
-                                    Dim IOEvent As Objects.LoopModifier = _mta.LoopContainer.Update(Found)
-                                    If IOEvent IsNot Nothing Then
-                                        IOEvent.SetName(AddIO.Name)
-                                        IOEvent.SetTwoWayID(AddIO.TwoWayID)
-                                        IOEvent.SetDescription(AddIO.Description)
-                                        IOEvent.SetInPit(False)
-                                        _mta.CommitChanges()
-                                    End If
-                                End If
+                                Catch ex As Exception
+                                    SendError(ex, EventLogEntryType.Error)
+                                End Try
                                 LoopAddList.RemoveAt(0)
                             End If
                         End SyncLock
@@ -480,7 +505,13 @@ Partial Public Class X2Connection
                         X2Sdk.ProcessMessageQueue(TimeSpan.FromMilliseconds(1000 / RefreshRate))
                     Catch ex As Exception
                         SendError(ex, EventLogEntryType.Error)
-                        ' An error is logged and the loop carries on; only CloseX2 ends it.
+                        ' An error is logged, the SDK's data is still processed, and the loop
+                        ' carries on; only CloseX2 ends it.
+                        Try
+                            X2Sdk.ProcessMessageQueue(TimeSpan.FromMilliseconds(1000 / RefreshRate))
+                        Catch exQueue As Exception
+                            SendError(exQueue, EventLogEntryType.Error)
+                        End Try
                         Continue While
                     End Try
                 End While
@@ -492,8 +523,8 @@ Partial Public Class X2Connection
                 X2Sdk.Dispose()
                 Console.WriteLine("End of X2 Connection")
                 ' This reports code 2 to subscribers after the loop ends, and CloseX2 runs again
-                ' through it.
-                NotifyConnectionState(MylapsSDK.MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECEIVING_FAILED, _mta)
+                ' through it, unless a newer connection has replaced this one.
+                If X2Thread Is System.Threading.Thread.CurrentThread Then NotifyConnectionState(MylapsSDK.MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECEIVING_FAILED, _mta)
             End Using
         Catch ex As DllNotFoundException
             SendError(ex, EventLogEntryType.Error)

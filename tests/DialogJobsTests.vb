@@ -77,7 +77,7 @@ Public Class DialogJobsTests
         ConnectAndWaitForTheCars()
         Dim Shown As New List(Of String)
         FormDriver.OnOpen(Of CANMessage)(Sub(Dialog)
-                                             For Each Bad In New Action() {Sub() Dialog.TransponderTB.Text = "10a1", Sub() Dialog.DataTB3.Text = "1G", Sub() Dialog.DataTB4.Text = "100", Sub() Dialog.HexIDTB.Text = "10000", Sub() Dialog.HexIDTB.Text = ""}
+                                             For Each Bad In New Action() {Sub() Dialog.TransponderTB.Text = "10a1", Sub() Dialog.DataTB3.Text = "1G", Sub() Dialog.DataTB4.Text = "100", Sub() Dialog.HexIDTB.Text = "10000", Sub() Dialog.HexIDTB.Text = "", Sub() Dialog.TransponderTB.Text = "10 01", Sub() Dialog.TransponderTB.Text = "4294967296", Sub() Dialog.TimeoutCB.Text = "ten"}
                                                  Dialog.TransponderTB.Text = "1001"
                                                  Dialog.HexIDTB.Text = "7FF"
                                                  Dialog.DataTB3.Text = "00"
@@ -90,7 +90,7 @@ Public Class DialogJobsTests
         X2Jobs.MarkerMenu(Main, 1001, "Send CAN Message")
         Assert.Null(FormDriver.Failure)
         Assert.Empty(MapDriver.Failures)
-        Assert.Equal(5, Shown.Count)
+        Assert.Equal(8, Shown.Count)
         Assert.DoesNotContain("CAN 2047", Output())
     End Sub
 
@@ -99,6 +99,7 @@ Public Class DialogJobsTests
         X2Jobs.Connect(Main)
         Dim Rows As New List(Of String)
         Dim Asked As String = Nothing
+        Dim Shown As New List(Of String)
         FormDriver.OnOpen(Of CompetitorEditor)(
             Sub(Editor)
                 Dim Names = Function() String.Join(" ", Editor.CompetitorListLB.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(3).Text).OrderBy(Function(n) n))
@@ -115,6 +116,10 @@ Public Class DialogJobsTests
                                                          Edit.ClassCB.Text = "Touring"
                                                          Edit.FirstNameTB.Text = "Dee"
                                                          Edit.LastNameTB.Text = "Kay"
+                                                         Edit.RacelinkTB.Text = "10 04"
+                                                         OnMessageBox("OK", Shown)
+                                                         Edit.SaveBTN.PerformClick()
+                                                         Assert.Equal({"OK"}, Shown)
                                                          Edit.RacelinkTB.Text = "1004"
                                                          Edit.NextBTN.PerformClick()
                                                          Assert.Equal("", Edit.LastNameTB.Text)

@@ -160,6 +160,8 @@ Public Class MapEditorTests
                  Raise(Map, "KeyUp", New KeyEventArgs(Keys.Delete))
                  Assert.Equal({A(0), Dropped.Lat & "," & Dropped.Lng}, Rows(Editor))
                  Assert.True(Editor.ZonePointsList.Items(0).Selected)
+                 Editor.ZonePointsList.SelectedItems.Clear()
+                 Raise(Map, "KeyUp", New KeyEventArgs(Keys.Up))
                  Editor.ZonesSaveBTN.PerformClick()
              End Sub)
         Assert.Equal(2, Form1.ZonesOverlay.Polygons.Single().Points.Count)

@@ -7,7 +7,7 @@ Public Class CANMessage
 
     Private Sub SendBTN_Click(sender As Object, z As EventArgs) Handles SendBTN.Click
         'Validates Input and sends CAN Message
-        If Not Regex.IsMatch(TransponderTB.Text, "^[0-9 ]+$") Then
+        If Not Regex.IsMatch(TransponderTB.Text, "^[0-9 ]+$") OrElse Not UInt32.TryParse(TransponderTB.Text, Nothing) Then
             MsgBox("Transponder Number contains invalid characters.")
             Exit Sub
         End If
@@ -52,6 +52,11 @@ Public Class CANMessage
         ' The ID is read as base-16, like the data boxes: "1F0" is 496; above FFFF is rejected.
         If Not UInt16.TryParse(HexIDTB.Text, Globalization.NumberStyles.HexNumber, Nothing, HexID) Then
             MsgBox("Hex ID is Invalid")
+            Exit Sub
+        End If
+
+        If Not UInt16.TryParse(TimeoutCB.Text, Nothing) Then
+            MsgBox("Timeout is Invalid")
             Exit Sub
         End If
 

@@ -775,14 +775,14 @@ Public Class Configure
                         End If
                     Next
                 End If
-            ElseIf e.KeyCode = Keys.Up Then
+            ElseIf e.KeyCode = Keys.Up And ZonePointsList.SelectedItems.Count > 0 Then
                 Dim index As Integer = ZonePointsList.Items.IndexOf(ZonePointsList.SelectedItems(0))
                 If index > 0 Then
                     ZonePointsList.Items(index - 1).Selected = True
                 Else
                     ZonePointsList.Items(ZonePointsList.Items.Count - 1).Selected = True
                 End If
-            ElseIf e.KeyCode = Keys.Down Then
+            ElseIf e.KeyCode = Keys.Down And ZonePointsList.SelectedItems.Count > 0 Then
                 Dim index As Integer = ZonePointsList.Items.IndexOf(ZonePointsList.SelectedItems(0))
                 If index < ZonePointsList.Items.Count - 1 Then
                     ZonePointsList.Items(index + 1).Selected = True

@@ -59,37 +59,42 @@ Public Class EditCompetitor
     Private Sub SaveBTN_Click(sender As Object, e As EventArgs) Handles SaveBTN.Click
         Dim Competitor As New PRIRIMEXCompetitor
 
-        With Competitor
-            .CarNumber = NumberTB.Text
-            .CarClass = ClassCB.Text
-            .FirstName = FirstNameTB.Text
-            .LastName = LastNameTB.Text
-            .GUID = GUIDTB.Text
+        Try
+            With Competitor
+                .CarNumber = NumberTB.Text
+                .CarClass = ClassCB.Text
+                .FirstName = FirstNameTB.Text
+                .LastName = LastNameTB.Text
+                .GUID = GUIDTB.Text
 
-            .MainOwner = MainOwnerCH.Checked
-            .BackupOwner = BackupOwnerCH.Checked
-            .RacelinkOwner = RacelinkOwnerCH.Checked
+                .MainOwner = MainOwnerCH.Checked
+                .BackupOwner = BackupOwnerCH.Checked
+                .RacelinkOwner = RacelinkOwnerCH.Checked
 
-            If MainTranTB.Text = "" Then
-                .MainTransponder = UInt32.MaxValue
-            Else
-                ' Non-empty text is converted on assignment. If that fails, the handler stops
-                ' before AddCompetitor.
-                .MainTransponder = MainTranTB.Text
-            End If
+                If MainTranTB.Text = "" Then
+                    .MainTransponder = UInt32.MaxValue
+                Else
+                    ' Non-empty text is converted on assignment. If that fails, a message is shown
+                    ' and the handler stops before AddCompetitor.
+                    .MainTransponder = MainTranTB.Text
+                End If
 
-            If BackupTranTB.Text = "" Then
-                .BackupTransponder = UInt32.MaxValue
-            Else
-                .BackupTransponder = BackupTranTB.Text
-            End If
+                If BackupTranTB.Text = "" Then
+                    .BackupTransponder = UInt32.MaxValue
+                Else
+                    .BackupTransponder = BackupTranTB.Text
+                End If
 
-            If RacelinkTB.Text = "" Then
-                .RacelinkTransponder = UInt32.MaxValue
-            Else
-                .RacelinkTransponder = RacelinkTB.Text
-            End If
-        End With
+                If RacelinkTB.Text = "" Then
+                    .RacelinkTransponder = UInt32.MaxValue
+                Else
+                    .RacelinkTransponder = RacelinkTB.Text
+                End If
+            End With
+        Catch ex As Exception
+            MsgBox("Transponder Number is Invalid")
+            Exit Sub
+        End Try
 
         ' If AddCompetitor throws, WeSavedOne stays False and the form stays open.
         X2Master.AddCompetitor(Competitor)
@@ -100,35 +105,40 @@ Public Class EditCompetitor
 
     Private Sub NextBTN_Click(sender As Object, e As EventArgs) Handles NextBTN.Click
         Dim Competitor As New PRIRIMEXCompetitor
-        With Competitor
-            .CarNumber = NumberTB.Text
-            .CarClass = ClassCB.Text
-            .FirstName = FirstNameTB.Text
-            .LastName = LastNameTB.Text
-            .GUID = GUIDTB.Text
+        Try
+            With Competitor
+                .CarNumber = NumberTB.Text
+                .CarClass = ClassCB.Text
+                .FirstName = FirstNameTB.Text
+                .LastName = LastNameTB.Text
+                .GUID = GUIDTB.Text
 
-            .MainOwner = MainOwnerCH.Checked
-            .BackupOwner = BackupOwnerCH.Checked
-            .RacelinkOwner = RacelinkOwnerCH.Checked
+                .MainOwner = MainOwnerCH.Checked
+                .BackupOwner = BackupOwnerCH.Checked
+                .RacelinkOwner = RacelinkOwnerCH.Checked
 
-            If MainTranTB.Text = "" Then
-                .MainTransponder = UInt32.MaxValue
-            Else
-                .MainTransponder = MainTranTB.Text
-            End If
+                If MainTranTB.Text = "" Then
+                    .MainTransponder = UInt32.MaxValue
+                Else
+                    .MainTransponder = MainTranTB.Text
+                End If
 
-            If BackupTranTB.Text = "" Then
-                .BackupTransponder = UInt32.MaxValue
-            Else
-                .BackupTransponder = BackupTranTB.Text
-            End If
+                If BackupTranTB.Text = "" Then
+                    .BackupTransponder = UInt32.MaxValue
+                Else
+                    .BackupTransponder = BackupTranTB.Text
+                End If
 
-            If RacelinkTB.Text = "" Then
-                .RacelinkTransponder = UInt32.MaxValue
-            Else
-                .RacelinkTransponder = RacelinkTB.Text
-            End If
-        End With
+                If RacelinkTB.Text = "" Then
+                    .RacelinkTransponder = UInt32.MaxValue
+                Else
+                    .RacelinkTransponder = RacelinkTB.Text
+                End If
+            End With
+        Catch ex As Exception
+            MsgBox("Transponder Number is Invalid")
+            Exit Sub
+        End Try
         ' Fields are cleared only after AddCompetitor returns, so a failed send keeps the input.
         X2Master.AddCompetitor(Competitor)
         NumberTB.Text = ""

@@ -653,6 +653,7 @@ Public Class Form1
                     If temp_Class IsNot Nothing And class_image IsNot Nothing Then
                         temp_image = RacerCircles.CreateRacerCircle(class_image, temp_Number, ShowOnlyRegNumbers.Checked)
                     End If
+                    If class_image IsNot Nothing Then class_image.Dispose()
 
 
                     Dim marker As GMap.NET.WindowsForms.Markers.GMarkerGoogle = New GMarkerGoogle(New GMap.NET.PointLatLng(Latitude, Longitude), temp_image)
@@ -1651,7 +1652,7 @@ Public Class Form1
         Public Ignored As Boolean
         Public Property IsHidden As Boolean
             Get
-                Return Marker.IsVisible
+                Return Not Marker.IsVisible
             End Get
             Set(value As Boolean)
                 Marker.IsVisible = Not (value)

@@ -55,7 +55,7 @@ Partial Class ProxySettings
         '
         Me.ProxyPortNumber.Enabled = False
         Me.ProxyPortNumber.Location = New System.Drawing.Point(160, 52)
-        Me.ProxyPortNumber.Maximum = New Decimal(New Integer() {65565, 0, 0, 0})
+        Me.ProxyPortNumber.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.ProxyPortNumber.Name = "ProxyPortNumber"
         Me.ProxyPortNumber.Size = New System.Drawing.Size(63, 20)
         Me.ProxyPortNumber.TabIndex = 60

@@ -92,7 +92,7 @@ Public Class SplashScreen
                 End If
             End If
         Catch ex As Exception
-
+            ErrorLog.WriteEx(ex)
         End Try
 
         ' This overrides the designer's 5000 ms, giving a 2.5 second splash.

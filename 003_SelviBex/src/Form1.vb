@@ -1465,6 +1465,7 @@ Public Class Form1
                     GMap1.Overlays.Remove(CarMarkersOverlay)
                     CarMarkersOverlay = New GMapOverlay("CarMarkers")
                     GMap1.Overlays.Add(CarMarkersOverlay)
+                    DriverList.Clear()
                     GMap1.ReloadMap()
                 End If
             End Using

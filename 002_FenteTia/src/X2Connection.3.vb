@@ -501,18 +501,16 @@ Partial Public Class X2Connection
                             LocalEventData.CommitChanges()
                             _HasChanges = False
                         End If
-                        'Process the data from the SDK
-                        X2Sdk.ProcessMessageQueue(TimeSpan.FromMilliseconds(1000 / RefreshRate))
                     Catch ex As Exception
                         SendError(ex, EventLogEntryType.Error)
                         ' An error is logged, the SDK's data is still processed, and the loop
                         ' carries on; only CloseX2 ends it.
-                        Try
-                            X2Sdk.ProcessMessageQueue(TimeSpan.FromMilliseconds(1000 / RefreshRate))
-                        Catch exQueue As Exception
-                            SendError(exQueue, EventLogEntryType.Error)
-                        End Try
-                        Continue While
+                    End Try
+                    Try
+                        'Process the data from the SDK
+                        X2Sdk.ProcessMessageQueue(TimeSpan.FromMilliseconds(1000 / RefreshRate))
+                    Catch ex As Exception
+                        SendError(ex, EventLogEntryType.Error)
                     End Try
                 End While
 

@@ -17,11 +17,11 @@ Public Module CommonUses
 
     End Sub
 
-    Sub SendInfoMessage(Ex As String)
-        MsgBox(Ex, MsgBoxStyle.Information, "Something Went Wrong")
+    Sub SendInfoMessage(Message As String)
+        MsgBox(Message, MsgBoxStyle.Information, "Something Went Wrong")
     End Sub
-    Sub SendErrorMessage(Ex As String)
-        MsgBox(Ex, MsgBoxStyle.Critical, "Something Went Wrong")
+    Sub SendErrorMessage(Message As String)
+        MsgBox(Message, MsgBoxStyle.Critical, "Something Went Wrong")
     End Sub
     ''' <summary>
     ''' Stores each control's position and size as fractions of its parent and reapplies them when
@@ -81,7 +81,7 @@ Public Module CommonUses
                                 ctrl.Height = Int(thisParentHeight * thiscontrolInfo.heightPercent)
                                 ctrl.Top = Int(thisParentHeight * thiscontrolInfo.topOffsetPercent)
                                 ctrl.Left = Int(thisParentWidth * thiscontrolInfo.leftOffsetPercent)
-                                Dim newfont As Font = ctrl.Font
+                                Dim oldFont As Font = ctrl.Font
                                 ' The font scales by the average of the width and height ratios. A
                                 ' control first 300x100, now 450x100, gives 1.5 and 1, so a 10pt
                                 ' font becomes 12.5pt. The original size is used every time, so
@@ -91,7 +91,7 @@ Public Module CommonUses
                                 Dim sx As Single = ctrl.Width / thiscontrolInfo.originalWidth
                                 Dim sy As Single = ctrl.Height / thiscontrolInfo.originalHeight
                                 Dim fontscale As Single = (sx + sy) / 2
-                                ctrl.Font = New Font(newfont.FontFamily, thiscontrolInfo.originalFontSize * fontscale, newfont.Style)
+                                ctrl.Font = New Font(oldFont.FontFamily, thiscontrolInfo.originalFontSize * fontscale, oldFont.Style)
                             End If
                         Catch ex As Exception
 

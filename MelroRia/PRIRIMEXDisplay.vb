@@ -7,9 +7,9 @@ Public Module PRIRIMEXDisplay
     ''' </summary>
     Sub Display_MoveToSecondaryMonitor(form As Form, Maximise As Boolean)
         Dim monitors As Screen() = Screen.AllScreens
-        Dim stuff = monitors.FirstOrDefault(Function(x) Not x.Primary)
-        If stuff IsNot Nothing Then
-            Dim ptForm As Point = stuff.Bounds.Location
+        Dim secondaryScreen = monitors.FirstOrDefault(Function(x) Not x.Primary)
+        If secondaryScreen IsNot Nothing Then
+            Dim ptForm As Point = secondaryScreen.Bounds.Location
             ptForm.Offset(100, 100)
             form.Location = ptForm
             If Maximise = True Then

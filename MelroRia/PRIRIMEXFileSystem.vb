@@ -5,7 +5,7 @@ Public Module PRIRIMEXFileSystem
     ''' are added to the end and the file is created if missing. Any failure returns False instead
     ''' of throwing.
     ''' </summary>
-    Public Function SaveArrayToFile(array As List(Of String), PathToSave As String, Optional Append As Boolean = False) As Boolean
+    Public Function SaveArrayToFile(lines As List(Of String), PathToSave As String, Optional Append As Boolean = False) As Boolean
 
         Try
             If My.Computer.FileSystem.FileExists(PathToSave) And Not Append Then
@@ -13,7 +13,7 @@ Public Module PRIRIMEXFileSystem
             End If
             Using sw As StreamWriter = New StreamWriter(PathToSave, Append)
                 Dim s As String
-                For Each s In array
+                For Each s In lines
                     sw.WriteLine(s)
                 Next
                 sw.Flush()

@@ -29,7 +29,7 @@ Public Module PRIRIMEXFileSystem
     ''' Reads every line of the file into a list. A missing file or a read error shows a message box
     ''' and returns Nothing, so callers must check for Nothing. An empty file gives an empty list.
     ''' </summary>
-    Public Function LoadArrayToFile(PathToLoad As String) As List(Of String)
+    Public Function LoadArrayFromFile(PathToLoad As String) As List(Of String)
         Dim output As New List(Of String)
         Try
             If My.Computer.FileSystem.FileExists(PathToLoad) Then

@@ -174,7 +174,7 @@ Public Class Form1
         ' missing file leaves OffsetList as it was.
         If My.Computer.FileSystem.FileExists(FileLocation) Then
             Dim Offsets As List(Of String)
-            Offsets = PRIRIMEXFileSystem.LoadArrayToFile(FileLocation)
+            Offsets = PRIRIMEXFileSystem.LoadArrayFromFile(FileLocation)
             If Offsets.Count > 0 Then
                 If OffsetList Is Nothing Then
                     OffsetList = New List(Of TransponderOffsets)

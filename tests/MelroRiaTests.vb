@@ -142,9 +142,9 @@ Public Class MelroRiaTests
             Dim f As String = Path.Combine(dir, "laps.txt")
             Assert.True(SaveArrayToFile(New List(Of String) From {"a", "b"}, f))
             Assert.True(SaveArrayToFile(New List(Of String) From {"c"}, f, True))
-            Assert.Equal({"a", "b", "c"}, LoadArrayToFile(f))
+            Assert.Equal({"a", "b", "c"}, LoadArrayFromFile(f))
             Assert.True(SaveArrayToFile(New List(Of String) From {"d"}, f))
-            Assert.Equal({"d"}, LoadArrayToFile(f))
+            Assert.Equal({"d"}, LoadArrayFromFile(f))
         Finally
             Directory.Delete(dir, True)
         End Try

@@ -6,8 +6,7 @@ Public Module PRIRIMEXDisplay
     ''' that screen.
     ''' </summary>
     Sub Display_MoveToSecondaryMonitor(form As Form, Maximise As Boolean)
-        Dim monitors As Screen() = Screen.AllScreens
-        Dim secondaryScreen = monitors.FirstOrDefault(Function(x) Not x.Primary)
+        Dim secondaryScreen = Screen.AllScreens.FirstOrDefault(Function(x) Not x.Primary)
         If secondaryScreen IsNot Nothing Then
             Dim ptForm As Point = secondaryScreen.Bounds.Location
             ptForm.Offset(100, 100)

@@ -33,8 +33,7 @@ Public Module PRIRIMEXFileSystem
         Dim output As New List(Of String)
         Try
             If My.Computer.FileSystem.FileExists(PathToLoad) Then
-                Dim arr = File.ReadAllLines(PathToLoad)
-                For Each line In arr
+                For Each line In File.ReadAllLines(PathToLoad)
                     output.Add(line)
                 Next
 
@@ -122,8 +121,7 @@ Public Module PRIRIMEXFileSystem
     ''' </summary>
     Function CheckDirectory(Path As String, Optional CreateIfMissing As Boolean = True) As Boolean
         Try
-            Dim DirctoryExists As Boolean = My.Computer.FileSystem.DirectoryExists(Path)
-            If DirctoryExists Then
+            If My.Computer.FileSystem.DirectoryExists(Path) Then
                 Return True
             Else
                 If CreateIfMissing Then

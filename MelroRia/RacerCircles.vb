@@ -12,9 +12,7 @@ Public Module RacerCircles
         Return Color.FromArgb(rnd.Next(255), rnd.Next(255), rnd.Next(255))
     End Function
     Public Function RandBrush() As SolidBrush
-        Dim newBrush As SolidBrush = New SolidBrush(Color.FromArgb(rnd.Next(255), rnd.Next(255), rnd.Next(255)))
-
-        Return newBrush
+        Return New SolidBrush(Color.FromArgb(rnd.Next(255), rnd.Next(255), rnd.Next(255)))
     End Function
     ''' <summary>
     ''' Draws a 100x100 marker with a 50px disc in OldCircle, a 30px disc in FlagColour and the
@@ -22,12 +20,10 @@ Public Module RacerCircles
     ''' caller owns the returned Bitmap.
     ''' </summary>
     Public Function UpdateRacerCircle(FlagColour As Color, Number As String, OldCircle As Color) As Bitmap
-        Dim FlagCol As Color = FlagColour
-
         Dim PenCol As Pen = New Pen(Color.FromArgb(rnd.Next(30, 255), rnd.Next(30, 255), rnd.Next(30, 255)), 2)
         Dim bmp As New Bitmap(100, 100)
         Dim g As Graphics = Graphics.FromImage(bmp)
-        Dim FlagBrush As New SolidBrush(FlagCol)
+        Dim FlagBrush As New SolidBrush(FlagColour)
         Dim NumberBrush As New SolidBrush(Color.Black)
         Dim OldCircleBrush As SolidBrush = New SolidBrush(OldCircle)
         g.FillEllipse(OldCircleBrush, 25, 25, 50, 50)

@@ -1,6 +1,6 @@
 Imports FenteTia
 
-' Form1's marker menu (S7) and competitor editor (S10) on the X2 stand-in playing
+' Form1's marker menu and competitor editor on the X2 stand-in playing
 ' Form1X2Jobs.scenario.txt; the stand-in prints each CAN message it is sent.
 <Collection("Application data folder")>
 Public Class DialogJobsTests

@@ -370,27 +370,27 @@ Public Class Configure
     End Sub
     Private Sub ZonesAddBtn_Click(sender As Object, e As EventArgs) Handles ZonesAddBtn.Click
 
-        Dim NewMap As String = InputBox("Please enter a unique Zone name", "New Zone Name", "", 100, 100)
-        If NewMap <> "" Then
-            If CurrentMap.CheckZoneName(NewMap) Then
+        Dim NewZone As String = InputBox("Please enter a unique Zone name", "New Zone Name", "", 100, 100)
+        If NewZone <> "" Then
+            If CurrentMap.CheckZoneName(NewZone) Then
                 MsgBox("Name is not Unique, please try again", MsgBoxStyle.Exclamation, "Warning")
                 Return
             Else
-                Dim mapp As New Zones(NewMap)
-                mapp.Name = NewMap
-                CurrentMap.ZoneList.Add(mapp)
+                Dim AddedZone As New Zones(NewZone)
+                AddedZone.Name = NewZone
+                CurrentMap.ZoneList.Add(AddedZone)
                 ReloadZoneList()
             End If
         End If
     End Sub
     Private Sub ZoneRenameBTN_Click(sender As Object, e As EventArgs) Handles ZoneRenameBTN.Click
-        Dim NewMap As String = InputBox("Please enter a new unique Zone name", "New Zone Name", ZonesListCB.SelectedItem, 100, 100)
-        If (NewMap <> "") And (NewMap <> ZonesListCB.SelectedItem) Then
-            If CurrentMap.CheckZoneName(NewMap) Then
+        Dim NewZone As String = InputBox("Please enter a new unique Zone name", "New Zone Name", ZonesListCB.SelectedItem, 100, 100)
+        If (NewZone <> "") And (NewZone <> ZonesListCB.SelectedItem) Then
+            If CurrentMap.CheckZoneName(NewZone) Then
                 MsgBox("Name is not Unique, please try again", MsgBoxStyle.Exclamation, "Warning")
                 Return
             Else
-                If CurrentMap.RenameZone(ZonesListCB.SelectedItem, NewMap) Then
+                If CurrentMap.RenameZone(ZonesListCB.SelectedItem, NewZone) Then
                     ReloadZoneList()
                 Else
                     MsgBox("Unknown Error")
@@ -573,9 +573,9 @@ Public Class Configure
             If (ZonePointsList.SelectedItems.Count > 0) And (ZonePointsList.SelectedIndices(0) > 0) Then
                 For x = CurrentZone.Poly.Points.Count - 1 To 0 Step -1
                     If (CurrentZone.Poly.Points(x).Lat.ToString = ZonePointsList.SelectedItems(0).SubItems(0).Text) And (CurrentZone.Poly.Points(x).Lng.ToString = ZonePointsList.SelectedItems(0).SubItems(1).Text) Then
-                        Dim pntThing As PointLatLng = CurrentZone.Poly.Points(x)
+                        Dim MovedPoint As PointLatLng = CurrentZone.Poly.Points(x)
                         CurrentZone.Poly.Points.RemoveAt(x)
-                        CurrentZone.Poly.Points.Insert(x - 1, pntThing)
+                        CurrentZone.Poly.Points.Insert(x - 1, MovedPoint)
                         UpdatePointsList()
                         ZonePointsList.Items(x - 1).Selected = True
                         Exit For
@@ -592,9 +592,9 @@ Public Class Configure
             If (ZonePointsList.SelectedItems.Count > 0) And (ZonePointsList.SelectedIndices(0) < ZonePointsList.Items.Count - 1) Then
                 For x = CurrentZone.Poly.Points.Count - 1 To 0 Step -1
                     If (CurrentZone.Poly.Points(x).Lat.ToString = ZonePointsList.SelectedItems(0).SubItems(0).Text) And (CurrentZone.Poly.Points(x).Lng.ToString = ZonePointsList.SelectedItems(0).SubItems(1).Text) Then
-                        Dim pntThing As PointLatLng = CurrentZone.Poly.Points(x)
+                        Dim MovedPoint As PointLatLng = CurrentZone.Poly.Points(x)
                         CurrentZone.Poly.Points.RemoveAt(x)
-                        CurrentZone.Poly.Points.Insert(x + 1, pntThing)
+                        CurrentZone.Poly.Points.Insert(x + 1, MovedPoint)
                         UpdatePointsList()
                         ZonePointsList.Items(x + 1).Selected = True
                         Exit For
@@ -745,8 +745,8 @@ Public Class Configure
     ''' pixels the further the map is zoomed out.
     ''' </summary>
     Private Function PointClose(ByVal point As PointLatLng, target As PointLatLng) As Boolean
-        Dim Medium As Double = 0.00005
-        If ((point.Lat > target.Lat - Medium) And (point.Lat < target.Lat + Medium)) AndAlso ((point.Lng > target.Lng - Medium) And (point.Lng < target.Lng + Medium)) Then
+        Dim Tolerance As Double = 0.00005
+        If ((point.Lat > target.Lat - Tolerance) And (point.Lat < target.Lat + Tolerance)) AndAlso ((point.Lng > target.Lng - Tolerance) And (point.Lng < target.Lng + Tolerance)) Then
             Return True
         End If
         Return False

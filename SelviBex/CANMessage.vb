@@ -5,7 +5,7 @@ Public Class CANMessage
     Public X2Master As FenteTia.X2Connection
     Public TransponderNo As String
 
-    Private Sub SendBTN_Click(sender As Object, z As EventArgs) Handles SendBTN.Click
+    Private Sub SendBTN_Click(sender As Object, e As EventArgs) Handles SendBTN.Click
         'Validates Input and sends CAN Message
         If Not Regex.IsMatch(TransponderTB.Text, "^[0-9 ]+$") OrElse Not UInt32.TryParse(TransponderTB.Text, Nothing) Then
             MsgBox("Transponder Number contains invalid characters.")

@@ -612,14 +612,14 @@ Public Class Form1
     ''' Returns the first file in CarIcons whose name without its extension equals the class, or
     ''' Nothing. Image.FromFile keeps that file locked while the image is in use.
     ''' </summary>
-    Private Function GetClassImage(strIn As String) As Image
+    Private Function GetClassImage(ClassName As String) As Image
 
         Dim ClassImage As Image = Nothing
         If Registration IsNot Nothing Then
             Dim CarIconPath As String = Registration._FileLocation + "\CarIcons\"
             Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
             For Each filename As String In imagepath
-                If Path.GetFileNameWithoutExtension(filename) = strIn Then
+                If Path.GetFileNameWithoutExtension(filename) = ClassName Then
                     Dim img As Image = Image.FromFile(filename)
                     Return img
                 End If
@@ -764,11 +764,11 @@ Public Class Form1
             If DroppedMsgLB.InvokeRequired Then
                 DroppedMsgLB.Invoke(New AddItemDelagate(AddressOf AddItem), Str)
             Else
-                Dim STR2 As String() = Str.Split(",")
-                If STR2(2) = "WarmUpLap" Then STR2(2) = "Purple"
-                If STR2(2) = "ChequeredFlag" Then STR2(2) = "Finish"
-                If STR2(3) = "5" Then STR2(3) = "Fail"
-                DroppedMsgLB.Items.Insert(0, New ListViewItem(STR2))
+                Dim Fields As String() = Str.Split(",")
+                If Fields(2) = "WarmUpLap" Then Fields(2) = "Purple"
+                If Fields(2) = "ChequeredFlag" Then Fields(2) = "Finish"
+                If Fields(3) = "5" Then Fields(3) = "Fail"
+                DroppedMsgLB.Items.Insert(0, New ListViewItem(Fields))
             End If
         Catch ex As Exception
 
@@ -835,11 +835,11 @@ Public Class Form1
         Public LatOffset As Double
         Public LngOffset As Double
         Public Sub New(Str As String)
-            Dim A As String() = Str.Split(",")
-            If A.Count = 3 Then
-                TransponderID = A(0)
-                LatOffset = A(1)
-                LngOffset = A(2)
+            Dim Fields As String() = Str.Split(",")
+            If Fields.Count = 3 Then
+                TransponderID = Fields(0)
+                LatOffset = Fields(1)
+                LngOffset = Fields(2)
             End If
         End Sub
     End Class

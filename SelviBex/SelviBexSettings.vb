@@ -3,14 +3,14 @@ Imports MylapsSDK.OnboardFeed
 
 Public Module Objects
 
-    Function SaveObject(ByVal FileLocation As String, ByVal obj As SelviBexSettings)
+    Function SaveObject(ByVal FileLocation As String, ByVal Settings As SelviBexSettings)
         Try
             If My.Computer.FileSystem.FileExists(FileLocation) Then
                 My.Computer.FileSystem.DeleteFile(FileLocation)
             End If
             Dim fs As IO.Stream = New IO.FileStream(FileLocation, IO.FileMode.Create)
             Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            formatter.Serialize(fs, obj)
+            formatter.Serialize(fs, Settings)
             fs.Close()
         Catch ex As Exception
             Throw ex
@@ -42,14 +42,14 @@ End Module
 
 Public Module MapObjects
 
-    Function SaveMapObject(ByVal FileLocation As String, ByVal obj As Maps)
+    Function SaveMapObject(ByVal FileLocation As String, ByVal Map As Maps)
         Try
             If My.Computer.FileSystem.FileExists(FileLocation) Then
                 My.Computer.FileSystem.DeleteFile(FileLocation)
             End If
             Dim fs As IO.Stream = New IO.FileStream(FileLocation, IO.FileMode.Create)
             Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            formatter.Serialize(fs, obj)
+            formatter.Serialize(fs, Map)
             fs.Close()
         Catch ex As Exception
             Throw ex
@@ -121,19 +121,19 @@ End Module
             Dim appMaj As Integer = Integer.Parse(appVersion(0))
             Dim myMin As Integer = Integer.Parse(myVer(1))
             Dim appMin As Integer = Integer.Parse(appVersion(1))
-            Dim myCri As Integer = Integer.Parse(myVer(2))
-            Dim appCri As Integer = Integer.Parse(appVersion(2))
-            Dim myMin2 As Integer = Integer.Parse(myVer(3))
-            Dim appMin2 As Integer = Integer.Parse(appVersion(3))
+            Dim myBuild As Integer = Integer.Parse(myVer(2))
+            Dim appBuild As Integer = Integer.Parse(appVersion(2))
+            Dim myRevision As Integer = Integer.Parse(myVer(3))
+            Dim appRevision As Integer = Integer.Parse(appVersion(3))
 
             If appMaj > myMaj Then Return True
             If appMaj = myMaj Then
                 If appMin > myMin Then Return True
                 If appMin = myMin Then
-                    If appCri > myCri Then Return True
-                    If appCri = myCri Then
-                        If appMin2 > myMin2 Then Return False
-                        If appMin2 = myMin2 Then Return False
+                    If appBuild > myBuild Then Return True
+                    If appBuild = myBuild Then
+                        If appRevision > myRevision Then Return False
+                        If appRevision = myRevision Then Return False
                     End If
                 End If
             End If

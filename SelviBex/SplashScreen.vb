@@ -60,9 +60,9 @@ Public Class SplashScreen
             Directory.CreateDirectory(LocationFolder)
         End If
         If My.Computer.FileSystem.DirectoryExists(LocationFolder) Then
-            Dim fList As INI = New INI(LocationFolder & "\update.ini")
-            fList.WriteString("Updates", "AppDir", StartPath)
-            fList.WriteString("Updates", "Process", Registration._SoftwareName)
+            Dim UpdateIni As INI = New INI(LocationFolder & "\update.ini")
+            UpdateIni.WriteString("Updates", "AppDir", StartPath)
+            UpdateIni.WriteString("Updates", "Process", Registration._SoftwareName)
         End If
 
         Try

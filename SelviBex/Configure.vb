@@ -104,8 +104,7 @@ Public Class Configure
 
         ' Tiles are reloaded so they are fetched through the proxy.
         If My.Settings.ProxyEnabled Then
-            Dim port As Integer = My.Settings.ProxyPort
-            MapProviders.GMapProvider.WebProxy = New WebProxy(My.Settings.ProxyServer, port)
+            MapProviders.GMapProvider.WebProxy = New WebProxy(My.Settings.ProxyServer, My.Settings.ProxyPort)
             GMap2.ReloadMap()
         End If
         LoadMapsList()
@@ -727,7 +726,6 @@ Public Class Configure
             If ZonePointsList.SelectedItems.Count > 0 Then
                 For x = CurrentZone.Poly.Points.Count - 1 To 0 Step -1
                     If (CurrentZone.Poly.Points(x).Lat.ToString = ZonePointsList.SelectedItems(0).SubItems(0).Text) And (CurrentZone.Poly.Points(x).Lng.ToString = ZonePointsList.SelectedItems(0).SubItems(1).Text) Then
-                        Dim pntthing As PointLatLng = CurrentZone.Poly.Points(x)
                         CurrentZone.Poly.Points.RemoveAt(x)
                         CurrentZone.Poly.Points.Insert(x, GMap2.FromLocalToLatLng(e.X, e.Y))
                         UpdatePointsList()

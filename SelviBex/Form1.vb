@@ -197,8 +197,7 @@ Public Class Form1
             ' If the version cannot be read, the error is ignored and AppVersion stays empty. That
             ' empty value is then passed to NeedsUpdate and stored in new settings.
             Dim assemblyInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(Application.StartupPath + "\" + Registration._SoftwareName + ".exe")
-            Dim TempVersion As Version = Version.Parse(assemblyInfo.FileVersion)
-            AppVersion = TempVersion.ToString
+            AppVersion = Version.Parse(assemblyInfo.FileVersion).ToString
         Catch ex As Exception
         End Try
 
@@ -620,8 +619,7 @@ Public Class Form1
             Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
             For Each filename As String In imagepath
                 If Path.GetFileNameWithoutExtension(filename) = ClassName Then
-                    Dim img As Image = Image.FromFile(filename)
-                    Return img
+                    Return Image.FromFile(filename)
                 End If
             Next
         End If
@@ -1218,8 +1216,7 @@ Public Class Form1
 
     Private Sub Button5_Click(sender As Object, e As EventArgs)
         For f As Integer = ZonesOverlay.Polygons.Count - 1 To 0 Step -1
-            Dim bool As Boolean = ZonesOverlay.Polygons.Item(f).IsInside(marker.Position)
-            If bool = True Then
+            If ZonesOverlay.Polygons.Item(f).IsInside(marker.Position) Then
                 Exit For
             End If
         Next
@@ -1406,8 +1403,7 @@ Public Class Form1
     ''' </summary>
     Private Sub UpdateProxy()
         If My.Settings.ProxyEnabled Then
-            Dim port As Integer = My.Settings.ProxyPort
-            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, port)
+            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, My.Settings.ProxyPort)
             GMap1.ReloadMap()
         Else
             GMapProvider.WebProxy = Nothing
@@ -1711,7 +1707,7 @@ Public Class Form1
             End If
             ' Shows the name with the last known speed. A number change does not redraw the marker
             ' image.
-            Marker.ToolTipText = Name & vbNewLine & Speed.ToString + " Km/h"
+            Marker.ToolTipText = Name & vbNewLine & Speed + " Km/h"
             Return True
         End Function
         Public Function UpdateSpeed(_Speed As Double)
@@ -1724,9 +1720,7 @@ Public Class Form1
             ' Cars drawn with a class image have BackColour cleared, so flag acknowledgements
             ' leave their icon as it is.
             If BackColour <> Nothing Then
-                Dim temp_image As Bitmap
-                temp_image = RacerCircles.UpdateRacerCircle(ColourFromFlag(FlagAck), Number, BackColour)
-                Me.Marker.Bitmap = temp_image
+                Me.Marker.Bitmap = RacerCircles.UpdateRacerCircle(ColourFromFlag(FlagAck), Number, BackColour)
             End If
             Return True
         End Function

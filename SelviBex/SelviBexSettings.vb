@@ -30,11 +30,7 @@ Public Module Objects
             fs.Flush()
             fs.Close()
         End If
-        If loadObj IsNot Nothing Then
-            Return loadObj
-        Else
-            Return Nothing
-        End If
+        Return loadObj
     End Function
 
 
@@ -69,11 +65,7 @@ Public Module MapObjects
             fs.Flush()
             fs.Close()
         End If
-        If loadObj IsNot Nothing Then
-            Return loadObj
-        Else
-            Return Nothing
-        End If
+        Return loadObj
     End Function
 End Module
 

@@ -16,7 +16,7 @@ Public Class EditCompetitor
     Private Sub EditCompetitor_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         PRIRIMEXDisplay.Display_CenterForm(Me, Nothing)
         ' With no CurrentDriver the fields stay blank for a new entry.
-        If CurrentDriver Is Nothing = False Then
+        If CurrentDriver IsNot Nothing Then
             NumberTB.Text = CurrentDriver.Number
             ClassCB.Text = CurrentDriver.CompetitorClass
             FirstNameTB.Text = CurrentDriver.FirstName

@@ -674,7 +674,7 @@ Public Class Form1
                     End If
                     SyncLock (DriverListLock)
                         DriverList.Add(tempCar)
-                        CarMarkersOverlay.Markers.Add(DriverList.Item(DriverList.IndexOf(tempCar)).Marker)
+                        CarMarkersOverlay.Markers.Add(tempCar.Marker)
                     End SyncLock
                 Else
                     SyncLock (DriverListLock)

@@ -489,14 +489,14 @@ Public Class Form1
     Private Sub SendRacelinkCAN(ByVal sender As Object, ByVal e As EventArgs)
         Dim RacelinkNum As Integer = CType(sender, ToolStripMenuItem).Tag
         Console.WriteLine(String.Format("Send Racelink {0} CAN.", RacelinkNum))
-        Dim FlagEvent As New CANMessage()
+        Dim CANDialog As New CANMessage()
         Try
-            FlagEvent.X2Master = X2Master
-            FlagEvent.TransponderNo = RacelinkNum
-            FlagEvent.ShowDialog()
+            CANDialog.X2Master = X2Master
+            CANDialog.TransponderNo = RacelinkNum
+            CANDialog.ShowDialog()
         Finally
-            FlagEvent.X2Master = Nothing
-            FlagEvent.Dispose()
+            CANDialog.X2Master = Nothing
+            CANDialog.Dispose()
         End Try
     End Sub
 
@@ -847,7 +847,7 @@ Public Class Form1
     ''' is not the default point, so it waits about three seconds at most. A zoomin of -1 means zoom
     ''' 16; the bearing is reset to 0 either way.
     ''' </summary>
-    Private Sub ThreadRun(zoomin As Integer)
+    Private Sub CenterOnBaselinkThreadRun(zoomin As Integer)
         Try
             Dim A As Integer = 4
             Do
@@ -973,14 +973,14 @@ Public Class Form1
         CenterOnBaselink(zoom)
     End Sub
     ''' <summary>
-    ''' Runs on a background thread so the waits in ThreadRun do not freeze the form. IsBackground
-    ''' lets the process exit while the thread is still running.
+    ''' Runs on a background thread so the waits in CenterOnBaselinkThreadRun do not freeze the form.
+    ''' IsBackground lets the process exit while the thread is still running.
     ''' </summary>
     Private Sub CenterOnBaselink(Optional zoomin As Integer = -1)
-        Dim FollowTestThread As Thread
-        FollowTestThread = New Thread(AddressOf ThreadRun)
-        FollowTestThread.IsBackground = True
-        FollowTestThread.Start(zoomin)
+        Dim CenterThread As Thread
+        CenterThread = New Thread(AddressOf CenterOnBaselinkThreadRun)
+        CenterThread.IsBackground = True
+        CenterThread.Start(zoomin)
 
 
     End Sub

@@ -119,9 +119,9 @@ Public Class CompetitorEditor
             End If
             Dim GUID As String = templist(X).GUID.ToString
 
-            Dim driver As New ListViewItem(New String() {No, CompClass, FName, LName, MT, BT, RaceLink, GUID})
+            Dim Row As New ListViewItem(New String() {No, CompClass, FName, LName, MT, BT, RaceLink, GUID})
 
-            CompetitorListLB.Items.Add(driver)
+            CompetitorListLB.Items.Add(Row)
             ' Classes are only ever added to the class list, never removed, even when no
             ' competitor in that class remains.
             AddToClassList(CompClass)

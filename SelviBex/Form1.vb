@@ -159,8 +159,8 @@ Public Class Form1
         If My.Computer.FileSystem.DirectoryExists(Registration._FileLocation + "\CarIcons") = 0 Then
             My.Computer.FileSystem.CreateDirectory(Registration._FileLocation + "\CarIcons")
             Dim SourceFolder As String = Application.StartupPath + "\DefaultIcons\"
-            Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(SourceFolder)
-            For Each filename As String In imagepath
+            Dim ImageFiles As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(SourceFolder)
+            For Each filename As String In ImageFiles
                 Dim ReturnImageFileName As String = Registration._FileLocation + "\CarIcons\" & Path.GetFileName(filename)
                 My.Computer.FileSystem.CopyFile(filename, ReturnImageFileName)
             Next
@@ -616,8 +616,8 @@ Public Class Form1
         Dim ClassImage As Image = Nothing
         If Registration IsNot Nothing Then
             Dim CarIconPath As String = Registration._FileLocation + "\CarIcons\"
-            Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
-            For Each filename As String In imagepath
+            Dim ImageFiles As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
+            For Each filename As String In ImageFiles
                 If Path.GetFileNameWithoutExtension(filename) = ClassName Then
                     Return Image.FromFile(filename)
                 End If

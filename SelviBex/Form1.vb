@@ -159,8 +159,8 @@ Public Class Form1
         If My.Computer.FileSystem.DirectoryExists(Registration._FileLocation + "\CarIcons") = 0 Then
             My.Computer.FileSystem.CreateDirectory(Registration._FileLocation + "\CarIcons")
             Dim SourceFolder As String = Application.StartupPath + "\DefaultIcons\"
-            Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(SourceFolder)
-            For Each filename As String In imagepath
+            Dim ImageFiles As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(SourceFolder)
+            For Each filename As String In ImageFiles
                 Dim ReturnImageFileName As String = Registration._FileLocation + "\CarIcons\" & Path.GetFileName(filename)
                 My.Computer.FileSystem.CopyFile(filename, ReturnImageFileName)
             Next
@@ -197,8 +197,7 @@ Public Class Form1
             ' If the version cannot be read, the error is ignored and AppVersion stays empty. That
             ' empty value is then passed to NeedsUpdate and stored in new settings.
             Dim assemblyInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(Application.StartupPath + "\" + Registration._SoftwareName + ".exe")
-            Dim TempVersion As Version = Version.Parse(assemblyInfo.FileVersion)
-            AppVersion = TempVersion.ToString
+            AppVersion = Version.Parse(assemblyInfo.FileVersion).ToString
         Catch ex As Exception
         End Try
 
@@ -490,14 +489,14 @@ Public Class Form1
     Private Sub SendRacelinkCAN(ByVal sender As Object, ByVal e As EventArgs)
         Dim RacelinkNum As Integer = CType(sender, ToolStripMenuItem).Tag
         Console.WriteLine(String.Format("Send Racelink {0} CAN.", RacelinkNum))
-        Dim FlagEvent As New CANMessage()
+        Dim CANDialog As New CANMessage()
         Try
-            FlagEvent.X2Master = X2Master
-            FlagEvent.TransponderNo = RacelinkNum
-            FlagEvent.ShowDialog()
+            CANDialog.X2Master = X2Master
+            CANDialog.TransponderNo = RacelinkNum
+            CANDialog.ShowDialog()
         Finally
-            FlagEvent.X2Master = Nothing
-            FlagEvent.Dispose()
+            CANDialog.X2Master = Nothing
+            CANDialog.Dispose()
         End Try
     End Sub
 
@@ -612,16 +611,15 @@ Public Class Form1
     ''' Returns the first file in CarIcons whose name without its extension equals the class, or
     ''' Nothing. Image.FromFile keeps that file locked while the image is in use.
     ''' </summary>
-    Private Function GetClassImage(strIn As String) As Image
+    Private Function GetClassImage(ClassName As String) As Image
 
         Dim ClassImage As Image = Nothing
         If Registration IsNot Nothing Then
             Dim CarIconPath As String = Registration._FileLocation + "\CarIcons\"
-            Dim imagepath As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
-            For Each filename As String In imagepath
-                If Path.GetFileNameWithoutExtension(filename) = strIn Then
-                    Dim img As Image = Image.FromFile(filename)
-                    Return img
+            Dim ImageFiles As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(CarIconPath)
+            For Each filename As String In ImageFiles
+                If Path.GetFileNameWithoutExtension(filename) = ClassName Then
+                    Return Image.FromFile(filename)
                 End If
             Next
         End If
@@ -676,7 +674,7 @@ Public Class Form1
                     End If
                     SyncLock (DriverListLock)
                         DriverList.Add(tempCar)
-                        CarMarkersOverlay.Markers.Add(DriverList.Item(DriverList.IndexOf(tempCar)).Marker)
+                        CarMarkersOverlay.Markers.Add(tempCar.Marker)
                     End SyncLock
                 Else
                     SyncLock (DriverListLock)
@@ -764,11 +762,11 @@ Public Class Form1
             If DroppedMsgLB.InvokeRequired Then
                 DroppedMsgLB.Invoke(New AddItemDelagate(AddressOf AddItem), Str)
             Else
-                Dim STR2 As String() = Str.Split(",")
-                If STR2(2) = "WarmUpLap" Then STR2(2) = "Purple"
-                If STR2(2) = "ChequeredFlag" Then STR2(2) = "Finish"
-                If STR2(3) = "5" Then STR2(3) = "Fail"
-                DroppedMsgLB.Items.Insert(0, New ListViewItem(STR2))
+                Dim Fields As String() = Str.Split(",")
+                If Fields(2) = "WarmUpLap" Then Fields(2) = "Purple"
+                If Fields(2) = "ChequeredFlag" Then Fields(2) = "Finish"
+                If Fields(3) = "5" Then Fields(3) = "Fail"
+                DroppedMsgLB.Items.Insert(0, New ListViewItem(Fields))
             End If
         Catch ex As Exception
 
@@ -835,11 +833,11 @@ Public Class Form1
         Public LatOffset As Double
         Public LngOffset As Double
         Public Sub New(Str As String)
-            Dim A As String() = Str.Split(",")
-            If A.Count = 3 Then
-                TransponderID = A(0)
-                LatOffset = A(1)
-                LngOffset = A(2)
+            Dim Fields As String() = Str.Split(",")
+            If Fields.Count = 3 Then
+                TransponderID = Fields(0)
+                LatOffset = Fields(1)
+                LngOffset = Fields(2)
             End If
         End Sub
     End Class
@@ -849,7 +847,7 @@ Public Class Form1
     ''' is not the default point, so it waits about three seconds at most. A zoomin of -1 means zoom
     ''' 16; the bearing is reset to 0 either way.
     ''' </summary>
-    Private Sub ThreadRun(zoomin As Integer)
+    Private Sub CenterOnBaselinkThreadRun(zoomin As Integer)
         Try
             Dim A As Integer = 4
             Do
@@ -975,14 +973,14 @@ Public Class Form1
         CenterOnBaselink(zoom)
     End Sub
     ''' <summary>
-    ''' Runs on a background thread so the waits in ThreadRun do not freeze the form. IsBackground
-    ''' lets the process exit while the thread is still running.
+    ''' Runs on a background thread so the waits in CenterOnBaselinkThreadRun do not freeze the form.
+    ''' IsBackground lets the process exit while the thread is still running.
     ''' </summary>
     Private Sub CenterOnBaselink(Optional zoomin As Integer = -1)
-        Dim FollowTestThread As Thread
-        FollowTestThread = New Thread(AddressOf ThreadRun)
-        FollowTestThread.IsBackground = True
-        FollowTestThread.Start(zoomin)
+        Dim CenterThread As Thread
+        CenterThread = New Thread(AddressOf CenterOnBaselinkThreadRun)
+        CenterThread.IsBackground = True
+        CenterThread.Start(zoomin)
 
 
     End Sub
@@ -1218,8 +1216,7 @@ Public Class Form1
 
     Private Sub Button5_Click(sender As Object, e As EventArgs)
         For f As Integer = ZonesOverlay.Polygons.Count - 1 To 0 Step -1
-            Dim bool As Boolean = ZonesOverlay.Polygons.Item(f).IsInside(marker.Position)
-            If bool = True Then
+            If ZonesOverlay.Polygons.Item(f).IsInside(marker.Position) Then
                 Exit For
             End If
         Next
@@ -1406,8 +1403,7 @@ Public Class Form1
     ''' </summary>
     Private Sub UpdateProxy()
         If My.Settings.ProxyEnabled Then
-            Dim port As Integer = My.Settings.ProxyPort
-            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, port)
+            GMapProvider.WebProxy = New System.Net.WebProxy(My.Settings.ProxyServer, My.Settings.ProxyPort)
             GMap1.ReloadMap()
         Else
             GMapProvider.WebProxy = Nothing
@@ -1711,7 +1707,7 @@ Public Class Form1
             End If
             ' Shows the name with the last known speed. A number change does not redraw the marker
             ' image.
-            Marker.ToolTipText = Name & vbNewLine & Speed.ToString + " Km/h"
+            Marker.ToolTipText = Name & vbNewLine & Speed + " Km/h"
             Return True
         End Function
         Public Function UpdateSpeed(_Speed As Double)
@@ -1724,9 +1720,7 @@ Public Class Form1
             ' Cars drawn with a class image have BackColour cleared, so flag acknowledgements
             ' leave their icon as it is.
             If BackColour <> Nothing Then
-                Dim temp_image As Bitmap
-                temp_image = RacerCircles.UpdateRacerCircle(ColourFromFlag(FlagAck), Number, BackColour)
-                Me.Marker.Bitmap = temp_image
+                Me.Marker.Bitmap = RacerCircles.UpdateRacerCircle(ColourFromFlag(FlagAck), Number, BackColour)
             End If
             Return True
         End Function

@@ -509,8 +509,8 @@ Partial Public Class X2Connection
 
 #Region "Read Lap"
     Private Sub NotifySystemSetup(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, systemSetups As List(Of SystemSetup), subject As MTA)
-        ' Type 4 notifications are not forwarded, here and in the other handlers that test for it.
-        If nType <> 4 Then
+        ' ResultUpdate notifications are not forwarded, here and in the other handlers that test for it.
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of SystemSetup)) In X2NotifySystem
                 act.Invoke(systemSetups)
             Next
@@ -518,7 +518,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyDevice(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, device As List(Of Device), mta As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of Device)) In X2NotifyDevice
                 act.Invoke(device)
             Next
@@ -545,7 +545,7 @@ Partial Public Class X2Connection
             End If
         Next
 
-        If notificationType <> 4 Then
+        If notificationType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of CANMessage)) In X2NotifyMessageReceived
                 act.Invoke(messages)
             Next
@@ -554,7 +554,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyPassingTrigger(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, passingTriggerList As List(Of PassingTrigger), subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of PassingTrigger)) In X2NotifyPassingTrigger
                 act.Invoke(passingTriggerList)
             Next
@@ -562,7 +562,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyCANMessage(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, canMessageList As List(Of CANMessage), subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of CANMessage)) In X2NotifyCANMessage
                 act.Invoke(canMessageList)
             Next
@@ -587,7 +587,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyLoopTrigger(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, loopTrigger As LoopTrigger, subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of LoopTrigger) In X2NotifyLoopTrigger
                 act.Invoke(loopTrigger)
             Next
@@ -605,7 +605,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyTransponderStatus(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, transponderStatus As TransponderStatus, eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of TransponderStatus) In X2NotifyTransponderStatus
                 act.Invoke(transponderStatus)
             Next
@@ -620,7 +620,7 @@ Partial Public Class X2Connection
 
 
     Private Sub NotifyLoop(ByVal nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ByVal loopList As List(Of [Loop]), ByVal subject As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of MylapsSDKLibrary.MDP_NOTIFY_TYPE, List(Of [Loop])) In X2NotifyLoop
                 act.Invoke(nType, loopList)
             Next
@@ -631,7 +631,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOTerminal(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioterminalList As List(Of IOTerminal), MTA As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of IOTerminal)) In X2NotifyIOTerminal
                 act.Invoke(ioterminalList)
             Next
@@ -639,7 +639,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOEvent(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioEventList As List(Of IOEvent), eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of IOEvent)) In X2NotifyIOEvent
                 act.Invoke(ioEventList)
             Next
@@ -656,7 +656,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOStatus(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioStatus As IOStatus, eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of IOStatus) In X2NotifyIOStatus
                 act.Invoke(ioStatus)
             Next
@@ -680,14 +680,14 @@ Partial Public Class X2Connection
     End Sub
 
     ''' <summary>
-    ''' Subscribers get every passing list, but only passings that are not type 4 restart the pit
+    ''' Subscribers get every passing list, but only passings not sent as ResultUpdate restart the pit
     ''' exit timers.
     ''' </summary>
     Private Sub NotifyPassing(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, passingList As List(Of Passing), subject As EventData)
         For Each act As Action(Of List(Of Passing)) In X2NotifyPassing
             act.Invoke(passingList)
         Next
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each PassingItem In passingList
                 SyncLock PitExitLock
                     For i As Integer = 0 To 3

@@ -429,9 +429,9 @@ Partial Public Class X2Connection
 
             ' Only Blue is marked as personal.
             If flag = OnboardFeed.Flag.Blue Then
-                _Feed.Personal = CByte(1)
+                _Feed.Personal = 1
             Else
-                _Feed.Personal = CByte(0)
+                _Feed.Personal = 0
             End If
 
             _Feed.Sector = CByte(Sector)
@@ -530,7 +530,7 @@ Partial Public Class X2Connection
             If message.IsOnboardFeedMessage Then
 
                 Dim onboardFeedMessage As New OnboardFeed.ReceivedOnboardFeedMessage(message)
-                If CInt(onboardFeedMessage.Type) = 336 Then
+                If onboardFeedMessage.Type = 336 Then
                     Dim Flag As New OnboardFeed.OnboardFeedFlag(onboardFeedMessage)
                 ElseIf onboardFeedMessage.Type >= 496 AndAlso onboardFeedMessage.Type <= 511 Then
                     ' general ack

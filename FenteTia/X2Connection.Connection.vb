@@ -428,10 +428,10 @@ Partial Public Class X2Connection
                                         End If
                                     Else
                                         ' Item Exists lets change it
-                                        Dim IOEvent As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Update(Found)
-                                        If IOEvent IsNot Nothing Then
-                                            IOEvent.SetName(AddIO.Name)
-                                            IOEvent.SetDescription(AddIO.Description)
+                                        Dim IOModifier As Objects.IOTerminalModifier = _mta.IOTerminalContainer.Update(Found)
+                                        If IOModifier IsNot Nothing Then
+                                            IOModifier.SetName(AddIO.Name)
+                                            IOModifier.SetDescription(AddIO.Description)
                                             _mta.CommitChanges()
                                         End If
                                     End If
@@ -445,9 +445,9 @@ Partial Public Class X2Connection
                         SyncLock LoopListSyncLock
                             ' Remove items
                             If LoopRemoveList.Count > 0 Then
-                                Dim RemoveIO As TempLoop = LoopRemoveList.Item(0)
+                                Dim RemoveLoop As TempLoop = LoopRemoveList.Item(0)
                                 Try
-                                    Dim Found As Objects.Loop = _mta.LoopContainer.Find(RemoveIO.ID)
+                                    Dim Found As Objects.Loop = _mta.LoopContainer.Find(RemoveLoop.ID)
                                     If Found IsNot Nothing Then
                                         _mta.LoopContainer.Delete(Found)
                                         _mta.CommitChanges()
@@ -459,32 +459,32 @@ Partial Public Class X2Connection
                             End If
                             'Add items.
                             If LoopAddList.Count > 0 Then
-                                Dim AddIO As TempLoop = LoopAddList.Item(0)
+                                Dim AddLoop As TempLoop = LoopAddList.Item(0)
                                 Try
                                     Dim Found As Objects.Loop = Nothing
-                                    For Each IO As Objects.Loop In _mta.LoopContainer.All
-                                        If IO.ID = AddIO.ID Then
-                                            Found = IO
+                                    For Each LoopItem As Objects.Loop In _mta.LoopContainer.All
+                                        If LoopItem.ID = AddLoop.ID Then
+                                            Found = LoopItem
                                         End If
                                     Next
                                     If Found Is Nothing Then
                                         ' Item does not exist Lets create it.
-                                        Dim IOModifier As Objects.LoopModifier = _mta.LoopContainer.Insert(AddIO.ID)
-                                        If IOModifier IsNot Nothing Then
-                                            IOModifier.SetName(AddIO.Name)
-                                            IOModifier.SetTwoWayID(AddIO.TwoWayID)
-                                            IOModifier.SetDescription(AddIO.Description)
-                                            IOModifier.SetInPit(False)
+                                        Dim LoopModifier As Objects.LoopModifier = _mta.LoopContainer.Insert(AddLoop.ID)
+                                        If LoopModifier IsNot Nothing Then
+                                            LoopModifier.SetName(AddLoop.Name)
+                                            LoopModifier.SetTwoWayID(AddLoop.TwoWayID)
+                                            LoopModifier.SetDescription(AddLoop.Description)
+                                            LoopModifier.SetInPit(False)
                                             _mta.CommitChanges()
                                         End If
                                     Else
                                         ' Item Exists lets change it
-                                        Dim IOEvent As Objects.LoopModifier = _mta.LoopContainer.Update(Found)
-                                        If IOEvent IsNot Nothing Then
-                                            IOEvent.SetName(AddIO.Name)
-                                            IOEvent.SetTwoWayID(AddIO.TwoWayID)
-                                            IOEvent.SetDescription(AddIO.Description)
-                                            IOEvent.SetInPit(False)
+                                        Dim LoopModifier As Objects.LoopModifier = _mta.LoopContainer.Update(Found)
+                                        If LoopModifier IsNot Nothing Then
+                                            LoopModifier.SetName(AddLoop.Name)
+                                            LoopModifier.SetTwoWayID(AddLoop.TwoWayID)
+                                            LoopModifier.SetDescription(AddLoop.Description)
+                                            LoopModifier.SetInPit(False)
                                             _mta.CommitChanges()
                                         End If
                                     End If

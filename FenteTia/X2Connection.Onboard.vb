@@ -666,11 +666,11 @@ Partial Public Class X2Connection
     ''' <summary>
     ''' This sets every online terminal with the given ID and ignores offline ones.
     ''' </summary>
-    Private Sub SendAllOutputs(ByVal mta As MTA, ByVal ID As Integer, ByVal Bool As Boolean)
+    Private Sub SendAllOutputs(ByVal mta As MTA, ByVal ID As Integer, ByVal TurnOn As Boolean)
         Dim Output As Byte = 255
         For Each terminal In mta.IOTerminalContainer.All
             If terminal.IsOnline() And terminal.ID = ID Then
-                If Bool Then
+                If TurnOn Then
                     mta.IOTerminalContainer.SetIOTerminalOutputState(terminal, Output, MylapsSDK.Objects.IO_OUTPUT_STATE.IOS_ON)
                 Else
                     mta.IOTerminalContainer.SetIOTerminalOutputState(terminal, Output, MylapsSDK.Objects.IO_OUTPUT_STATE.IOS_OFF)
@@ -1164,9 +1164,9 @@ Partial Public Class X2Connection
         Next
     End Sub
 
-    Private Sub SendInfo(ByVal Ex As String, ByVal State As EventLogEntryType)
+    Private Sub SendInfo(ByVal Message As String, ByVal State As EventLogEntryType)
         For Each act As Action(Of String, EventLogEntryType) In X2LogInfo
-            act.Invoke(Ex, State)
+            act.Invoke(Message, State)
         Next
     End Sub
 

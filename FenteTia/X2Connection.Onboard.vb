@@ -723,48 +723,48 @@ Partial Public Class X2Connection
     ''' </summary>
     Private Sub NotifyConnectionState(state As MylapsSDKLibrary.CONNECTIONSTATE, subject As Objects.MTA)
         ' Updates the form accordingly.
-        Dim _Return As Integer = 0
-        Dim _String As String = ""
+        Dim StateCode As Integer = 0
+        Dim Message As String = ""
         Select Case state
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING_FAILED ' Connection Trouble.
-                _String = "Failed to connect to the server"
-                _Return = 3
+                Message = "Failed to connect to the server"
+                StateCode = 3
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING ' Connection Error.
-                _String = "The connection failed to establish (end-point)"
-                _Return = 3
+                Message = "The connection failed to establish (end-point)"
+                StateCode = 3
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_ESTABLISHED_AUTHENTICATING ' Sign in to X2 is happening.
-                _String = "The connection is opened, trying to authenticate the user"
-                _Return = 0
+                Message = "The connection is opened, trying to authenticate the user"
+                StateCode = 0
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_AUTHENTICATION_FAILED ' Login problem.
-                _String = "Failed to authenticate the user"
-                _Return = 4
+                Message = "Failed to authenticate the user"
+                StateCode = 4
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_STREAMING ' Running.
-                _String = "The client receives streaming data"
-                _Return = 1
+                Message = "The client receives streaming data"
+                StateCode = 1
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECEIVING_FAILED ' Reconnecting is obscured.
-                _String = "The client stopped receiving streaming data"
-                _Return = 2
+                Message = "The client stopped receiving streaming data"
+                StateCode = 2
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECONNECTING ' May be reconnecting.
-                _String = "Trying to reconnect to the server"
-                _Return = 2
+                Message = "Trying to reconnect to the server"
+                StateCode = 2
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_BY_USER ' Disconnect button hit on X2.
-                _String = "The user explicitly killed the connection"
+                Message = "The user explicitly killed the connection"
                 ' MsgBox is modal, so this callback waits until the box is closed.
-                MsgBox(_String)
-                _Return = 3
+                MsgBox(Message)
+                StateCode = 3
                 CloseX2()
             Case Else
                 ' not currently handled state
         End Select
         For Each act As Action(Of Integer) In X2NotifyConnectionState
-            act.Invoke(_Return)
+            act.Invoke(StateCode)
         Next
-        Console.WriteLine(_String)
+        Console.WriteLine(Message)
     End Sub
 
 #End Region

@@ -1103,9 +1103,9 @@ Partial Public Class X2Connection
     Public Sub AddCompetitor(ByVal competitor As PRIRIMEXCompetitor)
         Dim _C As List(Of Competitor) = GetCompetitors()
         Dim Found As PRIRIMEXCompetitor = Nothing
-        For Each _D As Competitor In _C
-            If _D.GUID = competitor.GUID Then
-                Found = CompToPRIRIMEXComp(_D)
+        For Each Existing As Competitor In _C
+            If Existing.GUID = competitor.GUID Then
+                Found = CompToPRIRIMEXComp(Existing)
                 Exit For
             End If
         Next
@@ -1127,9 +1127,9 @@ Partial Public Class X2Connection
     Public Sub RemoveCompetitor(ByVal competitor As PRIRIMEXCompetitor)
         Dim _C As List(Of Competitor) = GetCompetitors()
         Dim Found As PRIRIMEXCompetitor = Nothing
-        For Each _D As Competitor In _C
-            If _D.GUID = competitor.GUID Then
-                Found = CompToPRIRIMEXComp(_D)
+        For Each Existing As Competitor In _C
+            If Existing.GUID = competitor.GUID Then
+                Found = CompToPRIRIMEXComp(Existing)
                 Exit For
             End If
         Next

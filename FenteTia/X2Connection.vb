@@ -237,7 +237,7 @@ Partial Public Class X2Connection
     Dim LoopAddList As New List(Of TempLoop)
     Dim LoopRemoveList As New List(Of TempLoop)
     Dim LoopListSyncLock As New Object
-#Disable Warning IDE0052 ' Remove unread private members
+#Enable Warning IDE0052 ' Remove unread private members
 
 
 #End Region

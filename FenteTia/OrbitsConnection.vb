@@ -124,8 +124,7 @@ Public Class OrbitsConnection
                 _Laps = 0
                 _Run = "--"
                 _Connected = False
-                ' 2 is the value of osConnectionFailed in the CONNECTIONSTATE order.
-                _Status = 2
+                _Status = CONNECTIONSTATE.osConnectionFailed
                 UpdateStatusState("Red", False)
             End If
         Catch ex As Exception

@@ -9,7 +9,7 @@ Public Class OrbitsConnection
     Private _ServerIP As IPAddress
     Private _DisconnectTimer As Date = Now
     Private Property StrIn As String = ""
-    Public Property X2LogErrors As New List(Of Action(Of Exception, EventLogEntryType))
+    Public Property LogErrors As New List(Of Action(Of Exception, EventLogEntryType))
     Public Function IsConnected() As Boolean
         Return _Connected
     End Function
@@ -499,7 +499,7 @@ Public Class OrbitsConnection
         End If
     End Sub
     Private Sub SendError(Ex As Exception, State As EventLogEntryType)
-        For Each A In X2LogErrors
+        For Each A In LogErrors
             A.Invoke(Ex, State)
         Next
     End Sub

@@ -399,8 +399,7 @@ Partial Public Class X2Connection
     Public Function SendFlag(ByVal eventData As EventData, ByVal transponder As RfTransponder, ByVal flag As OnboardFeed.Flag, Optional Sector As Integer = 0) As String
         If transponder IsNot Nothing Then
             If ResendFlags Then
-                Dim SetFlag As New TransponderSet(transponder, flag)
-                AddToTransponderRetryList(SetFlag)
+                AddToTransponderRetryList(New TransponderSet(transponder, flag))
             End If
 
             Dim _Feed As New OnboardFeed.OnboardFeedFlag()

@@ -9,7 +9,7 @@ Public Class OrbitsConnection
     Private _ServerIP As IPAddress
     Private _DisconnectTimer As Date = Now
     Private Property StrIn As String = ""
-    Public Property X2LogErrors As New List(Of Action(Of Exception, EventLogEntryType))
+    Public Property LogErrors As New List(Of Action(Of Exception, EventLogEntryType))
     Public Function IsConnected() As Boolean
         Return _Connected
     End Function
@@ -124,8 +124,7 @@ Public Class OrbitsConnection
                 _Laps = 0
                 _Run = "--"
                 _Connected = False
-                ' 2 is the value of osConnectionFailed in the CONNECTIONSTATE order.
-                _Status = 2
+                _Status = CONNECTIONSTATE.osConnectionFailed
                 UpdateStatusState("Red", False)
             End If
         Catch ex As Exception
@@ -500,7 +499,7 @@ Public Class OrbitsConnection
         End If
     End Sub
     Private Sub SendError(Ex As Exception, State As EventLogEntryType)
-        For Each A In X2LogErrors
+        For Each A In LogErrors
             A.Invoke(Ex, State)
         Next
     End Sub

@@ -399,8 +399,7 @@ Partial Public Class X2Connection
     Public Function SendFlag(ByVal eventData As EventData, ByVal transponder As RfTransponder, ByVal flag As OnboardFeed.Flag, Optional Sector As Integer = 0) As String
         If transponder IsNot Nothing Then
             If ResendFlags Then
-                Dim SetFlag As New TransponderSet(transponder, flag)
-                AddToTransponderRetryList(SetFlag)
+                AddToTransponderRetryList(New TransponderSet(transponder, flag))
             End If
 
             Dim _Feed As New OnboardFeed.OnboardFeedFlag()
@@ -429,9 +428,9 @@ Partial Public Class X2Connection
 
             ' Only Blue is marked as personal.
             If flag = OnboardFeed.Flag.Blue Then
-                _Feed.Personal = CByte(1)
+                _Feed.Personal = 1
             Else
-                _Feed.Personal = CByte(0)
+                _Feed.Personal = 0
             End If
 
             _Feed.Sector = CByte(Sector)
@@ -509,8 +508,8 @@ Partial Public Class X2Connection
 
 #Region "Read Lap"
     Private Sub NotifySystemSetup(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, systemSetups As List(Of SystemSetup), subject As MTA)
-        ' Type 4 notifications are not forwarded, here and in the other handlers that test for it.
-        If nType <> 4 Then
+        ' ResultUpdate notifications are not forwarded, here and in the other handlers that test for it.
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of SystemSetup)) In X2NotifySystem
                 act.Invoke(systemSetups)
             Next
@@ -518,7 +517,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyDevice(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, device As List(Of Device), mta As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of Device)) In X2NotifyDevice
                 act.Invoke(device)
             Next
@@ -530,7 +529,7 @@ Partial Public Class X2Connection
             If message.IsOnboardFeedMessage Then
 
                 Dim onboardFeedMessage As New OnboardFeed.ReceivedOnboardFeedMessage(message)
-                If CInt(onboardFeedMessage.Type) = 336 Then
+                If onboardFeedMessage.Type = 336 Then
                     Dim Flag As New OnboardFeed.OnboardFeedFlag(onboardFeedMessage)
                 ElseIf onboardFeedMessage.Type >= 496 AndAlso onboardFeedMessage.Type <= 511 Then
                     ' general ack
@@ -545,7 +544,7 @@ Partial Public Class X2Connection
             End If
         Next
 
-        If notificationType <> 4 Then
+        If notificationType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of CANMessage)) In X2NotifyMessageReceived
                 act.Invoke(messages)
             Next
@@ -554,7 +553,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyPassingTrigger(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, passingTriggerList As List(Of PassingTrigger), subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of PassingTrigger)) In X2NotifyPassingTrigger
                 act.Invoke(passingTriggerList)
             Next
@@ -562,7 +561,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyCANMessage(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, canMessageList As List(Of CANMessage), subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of CANMessage)) In X2NotifyCANMessage
                 act.Invoke(canMessageList)
             Next
@@ -587,7 +586,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyLoopTrigger(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, loopTrigger As LoopTrigger, subject As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of LoopTrigger) In X2NotifyLoopTrigger
                 act.Invoke(loopTrigger)
             Next
@@ -605,7 +604,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyTransponderStatus(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, transponderStatus As TransponderStatus, eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of TransponderStatus) In X2NotifyTransponderStatus
                 act.Invoke(transponderStatus)
             Next
@@ -620,7 +619,7 @@ Partial Public Class X2Connection
 
 
     Private Sub NotifyLoop(ByVal nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ByVal loopList As List(Of [Loop]), ByVal subject As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of MylapsSDKLibrary.MDP_NOTIFY_TYPE, List(Of [Loop])) In X2NotifyLoop
                 act.Invoke(nType, loopList)
             Next
@@ -631,7 +630,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOTerminal(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioterminalList As List(Of IOTerminal), MTA As MTA)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of IOTerminal)) In X2NotifyIOTerminal
                 act.Invoke(ioterminalList)
             Next
@@ -639,7 +638,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOEvent(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioEventList As List(Of IOEvent), eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of List(Of IOEvent)) In X2NotifyIOEvent
                 act.Invoke(ioEventList)
             Next
@@ -656,7 +655,7 @@ Partial Public Class X2Connection
     End Sub
 
     Private Sub NotifyIOStatus(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, ioStatus As IOStatus, eventData As EventData)
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each act As Action(Of IOStatus) In X2NotifyIOStatus
                 act.Invoke(ioStatus)
             Next
@@ -666,11 +665,11 @@ Partial Public Class X2Connection
     ''' <summary>
     ''' This sets every online terminal with the given ID and ignores offline ones.
     ''' </summary>
-    Private Sub SendAllOutputs(ByVal mta As MTA, ByVal ID As Integer, ByVal Bool As Boolean)
+    Private Sub SendAllOutputs(ByVal mta As MTA, ByVal ID As Integer, ByVal TurnOn As Boolean)
         Dim Output As Byte = 255
         For Each terminal In mta.IOTerminalContainer.All
             If terminal.IsOnline() And terminal.ID = ID Then
-                If Bool Then
+                If TurnOn Then
                     mta.IOTerminalContainer.SetIOTerminalOutputState(terminal, Output, MylapsSDK.Objects.IO_OUTPUT_STATE.IOS_ON)
                 Else
                     mta.IOTerminalContainer.SetIOTerminalOutputState(terminal, Output, MylapsSDK.Objects.IO_OUTPUT_STATE.IOS_OFF)
@@ -680,14 +679,14 @@ Partial Public Class X2Connection
     End Sub
 
     ''' <summary>
-    ''' Subscribers get every passing list, but only passings that are not type 4 restart the pit
+    ''' Subscribers get every passing list, but only passings not sent as ResultUpdate restart the pit
     ''' exit timers.
     ''' </summary>
     Private Sub NotifyPassing(nType As MylapsSDKLibrary.MDP_NOTIFY_TYPE, passingList As List(Of Passing), subject As EventData)
         For Each act As Action(Of List(Of Passing)) In X2NotifyPassing
             act.Invoke(passingList)
         Next
-        If nType <> 4 Then
+        If nType <> MylapsSDKLibrary.MDP_NOTIFY_TYPE.ResultUpdate Then
             For Each PassingItem In passingList
                 SyncLock PitExitLock
                     For i As Integer = 0 To 3
@@ -723,48 +722,48 @@ Partial Public Class X2Connection
     ''' </summary>
     Private Sub NotifyConnectionState(state As MylapsSDKLibrary.CONNECTIONSTATE, subject As Objects.MTA)
         ' Updates the form accordingly.
-        Dim _Return As Integer = 0
-        Dim _String As String = ""
+        Dim StateCode As Integer = 0
+        Dim Message As String = ""
         Select Case state
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING_FAILED ' Connection Trouble.
-                _String = "Failed to connect to the server"
-                _Return = 3
+                Message = "Failed to connect to the server"
+                StateCode = 3
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_ERROR_CONNECTING ' Connection Error.
-                _String = "The connection failed to establish (end-point)"
-                _Return = 3
+                Message = "The connection failed to establish (end-point)"
+                StateCode = 3
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_ESTABLISHED_AUTHENTICATING ' Sign in to X2 is happening.
-                _String = "The connection is opened, trying to authenticate the user"
-                _Return = 0
+                Message = "The connection is opened, trying to authenticate the user"
+                StateCode = 0
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_AUTHENTICATION_FAILED ' Login problem.
-                _String = "Failed to authenticate the user"
-                _Return = 4
+                Message = "Failed to authenticate the user"
+                StateCode = 4
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_STREAMING ' Running.
-                _String = "The client receives streaming data"
-                _Return = 1
+                Message = "The client receives streaming data"
+                StateCode = 1
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECEIVING_FAILED ' Reconnecting is obscured.
-                _String = "The client stopped receiving streaming data"
-                _Return = 2
+                Message = "The client stopped receiving streaming data"
+                StateCode = 2
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_RECONNECTING ' May be reconnecting.
-                _String = "Trying to reconnect to the server"
-                _Return = 2
+                Message = "Trying to reconnect to the server"
+                StateCode = 2
                 CloseX2()
             Case MylapsSDKLibrary.CONNECTIONSTATE.CS_DISCONNECTED_BY_USER ' Disconnect button hit on X2.
-                _String = "The user explicitly killed the connection"
+                Message = "The user explicitly killed the connection"
                 ' MsgBox is modal, so this callback waits until the box is closed.
-                MsgBox(_String)
-                _Return = 3
+                MsgBox(Message)
+                StateCode = 3
                 CloseX2()
             Case Else
                 ' not currently handled state
         End Select
         For Each act As Action(Of Integer) In X2NotifyConnectionState
-            act.Invoke(_Return)
+            act.Invoke(StateCode)
         Next
-        Console.WriteLine(_String)
+        Console.WriteLine(Message)
     End Sub
 
 #End Region
@@ -1103,9 +1102,9 @@ Partial Public Class X2Connection
     Public Sub AddCompetitor(ByVal competitor As PRIRIMEXCompetitor)
         Dim _C As List(Of Competitor) = GetCompetitors()
         Dim Found As PRIRIMEXCompetitor = Nothing
-        For Each _D As Competitor In _C
-            If _D.GUID = competitor.GUID Then
-                Found = CompToPRIRIMEXComp(_D)
+        For Each Existing As Competitor In _C
+            If Existing.GUID = competitor.GUID Then
+                Found = CompToPRIRIMEXComp(Existing)
                 Exit For
             End If
         Next
@@ -1127,9 +1126,9 @@ Partial Public Class X2Connection
     Public Sub RemoveCompetitor(ByVal competitor As PRIRIMEXCompetitor)
         Dim _C As List(Of Competitor) = GetCompetitors()
         Dim Found As PRIRIMEXCompetitor = Nothing
-        For Each _D As Competitor In _C
-            If _D.GUID = competitor.GUID Then
-                Found = CompToPRIRIMEXComp(_D)
+        For Each Existing As Competitor In _C
+            If Existing.GUID = competitor.GUID Then
+                Found = CompToPRIRIMEXComp(Existing)
                 Exit For
             End If
         Next
@@ -1164,9 +1163,9 @@ Partial Public Class X2Connection
         Next
     End Sub
 
-    Private Sub SendInfo(ByVal Ex As String, ByVal State As EventLogEntryType)
+    Private Sub SendInfo(ByVal Message As String, ByVal State As EventLogEntryType)
         For Each act As Action(Of String, EventLogEntryType) In X2LogInfo
-            act.Invoke(Ex, State)
+            act.Invoke(Message, State)
         Next
     End Sub
 
